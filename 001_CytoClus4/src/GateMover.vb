@@ -11,7 +11,7 @@ Public MustInherit Class GateMover
     Implements IDisposable
 
     Private _disposed As Boolean
-    Protected ReadOnly _graph As ZedGraphControl
+    Protected ReadOnly _graph As ZedGraphControlEx
     Protected ReadOnly _xAxis As Axis
     Protected ReadOnly _yAxis As Axis
     Private ReadOnly _markerBrush As SolidBrush

@@ -113,7 +113,7 @@ Partial Public Class MainWindow
             _log.DebugFormat("My updatelocation is {0}", System.Deployment.Application.ApplicationDeployment.CurrentDeployment.UpdateLocation.AbsoluteUri)
 
             Try
-                ApplicationUpdater.CheckUpdateAsync(ApplicationUpdater.Options.Direct, System.Deployment.Application.ApplicationDeployment.CurrentDeployment, _productName, System.Deployment.Application.ApplicationDeployment.IsNetworkDeployed)
+                ApplicationUpdater.CheckUpdateAsync(ApplicationUpdater.Options.UserChoice, System.Deployment.Application.ApplicationDeployment.CurrentDeployment, _productName, System.Deployment.Application.ApplicationDeployment.IsNetworkDeployed)
             Catch ex As Exception
                 _log.Error("Checking for application updates.", ex)
                 MessageBox.Show(ex.Message, "Check for Updates", MessageBoxButton.OK, MessageBoxImage.Error)

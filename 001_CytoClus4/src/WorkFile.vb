@@ -1620,7 +1620,7 @@ Public Class WorkFile
         Await Task.Run(Sub()
                            Try
                                _datafile = New DataFileWrapper(_fileName, False)
-                               _datafile.EnableEawagFiltering = My.Settings.EnableEawagIISpikeFilter
+                               _datafile.EnableEawagFiltering = My.Settings.EnableAlterelIISpikeFilter
                            Catch ex As Exception
                                _fileOpenerCancel.Cancel()
                                MsgBox("The file could not be loaded due to the following error: " & vbCrLf & vbCrLf & ex.Message & vbCrLf & vbCrLf & "If this error occurs frequently, please contact DalreNia for support.", MsgBoxStyle.OkOnly, "Error opening file")

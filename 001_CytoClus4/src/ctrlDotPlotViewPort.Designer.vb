@@ -28,7 +28,7 @@ Partial Class ctrlDotPlotViewPort
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(ctrlDotPlotViewPort))
-        Me.dotPlotPane = New ZedGraph.ZedGraphControl()
+        Me.dotPlotPane = New ZedGraphControlEx()
         Me.ToolStrip1 = New SolraVik.GUI.ToolStripEx()
         Me.ToolStripLabel2 = New System.Windows.Forms.ToolStripLabel()
         Me.ToolStripButtonNormalMouseMode = New System.Windows.Forms.ToolStripButton()
@@ -253,7 +253,7 @@ Partial Class ctrlDotPlotViewPort
         Me.PerformLayout()
 
     End Sub
-    Friend WithEvents dotPlotPane As ZedGraph.ZedGraphControl
+    Friend WithEvents dotPlotPane As ZedGraphControlEx
     Friend WithEvents ToolStrip1 As SolraVik.GUI.ToolStripEx
     Friend WithEvents ToolStripSeparator1 As ToolStripSeparator
     Friend WithEvents ToolStripButtonNormalMouseMode As ToolStripButton

@@ -29,7 +29,7 @@ Partial Class ctrlHistogram
         Dim DataGridViewCellStyle5 As System.Windows.Forms.DataGridViewCellStyle = New System.Windows.Forms.DataGridViewCellStyle()
         Dim DataGridViewCellStyle6 As System.Windows.Forms.DataGridViewCellStyle = New System.Windows.Forms.DataGridViewCellStyle()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(ctrlHistogram))
-        Me.histGraph = New ZedGraph.ZedGraphControl()
+        Me.histGraph = New ZedGraphControlEx()
         Me.gridStatistics = New System.Windows.Forms.DataGridView()
         Me.ColorColumn = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.colSet = New System.Windows.Forms.DataGridViewTextBoxColumn()
@@ -302,7 +302,7 @@ Partial Class ctrlHistogram
         Me.PerformLayout()
 
     End Sub
-    Friend WithEvents histGraph As ZedGraph.ZedGraphControl
+    Friend WithEvents histGraph As ZedGraphControlEx
     Friend WithEvents ToolStripEx1 As SolraVik.GUI.ToolStripEx
     Friend WithEvents tsbCumulMode As ToolStripButton
     Friend WithEvents tsbNumberOfBins As ToolStripComboBox
