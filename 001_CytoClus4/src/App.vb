@@ -1,5 +1,3 @@
-Imports CytoClus4.DummyMicrosoft.Shell
-
 ''' <summary>
 ''' The WPF application: one instance per user, showing the main window.
 ''' </summary>
@@ -8,10 +6,10 @@ Public Class App
 
     <STAThread>
     Public Shared Sub Main()
-        If SingleInstance(Of App).InitializeAsFirstInstance("CytoClus4") Then
+        If DummyMicrosoft.Shell.SingleInstance(Of App).InitializeAsFirstInstance("CytoClus4") Then
             Dim application As New App()
             application.Run(New MainWindow())
-            SingleInstance(Of App).Cleanup()
+            DummyMicrosoft.Shell.SingleInstance(Of App).Cleanup()
         End If
     End Sub
 

@@ -1,5 +1,3 @@
-Imports System.Windows
-
 Namespace DummyMicrosoft.Shell
 
     ''' <summary>
@@ -12,7 +10,7 @@ Namespace DummyMicrosoft.Shell
     ''' <summary>
     ''' Keeps the application to one instance per user: the first instance holds a named mutex until Cleanup.
     ''' </summary>
-    Public NotInheritable Class SingleInstance(Of TApplication As Application)
+    Public NotInheritable Class SingleInstance(Of TApplication As System.Windows.Application)
 
         Private Shared _singleInstanceMutex As Threading.Mutex
 
