@@ -52,11 +52,11 @@ Namespace AdvancedDataGridView
         ''' <summary>Adds a row holding the values (one per column) right after the owner's last descendant.</summary>
         Public Overloads Function Add(ParamArray values() As Object) As TreeGridNode
             Dim row As New TreeGridNode With {.Parent = _owner}
-            row.Nodes = New TreeGridNodeCollection(_grid, row)
             row.CreateCells(_grid, values)
             Dim index As Integer = If(_owner Is Nothing, _grid.Rows.Count, LastRowIndex(_owner) + 1)
             If index = _grid.Rows.Count Then _grid.Rows.Add(row) Else _grid.Rows.Insert(index, row)
-            Dim node As TreeGridNode = _grid.Rows(index)
+            Dim node As TreeGridNode = _grid.Rows(index) ' the row the grid holds (a clone where it shares rows)
+            node.Nodes = New TreeGridNodeCollection(_grid, node)
             MyBase.Add(node)
             Return node
         End Function
