@@ -291,7 +291,7 @@ Public Class ChannelData_Hardware
             End Get
         End Property
 
-        Public Overrides ReadOnly Property Information As channel
+        Public Overrides ReadOnly Property Information As CytoSettings.channel
             Get
                 Return _channelDefinition
             End Get
@@ -584,7 +584,7 @@ Public Class ChannelData_Hardware
             End Get
         End Property
 
-        Default Public ReadOnly Property Parameter(left_right As LeftOrRightHalf, k As ParameterSelector) As Single
+        Default Public Overloads ReadOnly Property Parameter(left_right As LeftOrRightHalf, k As ParameterSelector) As Single
             Get
                 If Equals(_dualParameters(0), Nothing) Then
                     ' Both halves are allocated together the first time any half parameter is
@@ -632,11 +632,11 @@ Public Class ChannelData_Hardware
             End Get
         End Property
 
-        Public Overrides ReadOnly Property Information As channel
+        Public Overrides ReadOnly Property Information As CytoSettings.channel
             Get
                 ' A new channel object is returned on each read, so callers cannot rely on
                 ' reference equality.
-                Return New channel("FL Red Split", Color.OrangeRed)
+                Return New CytoSettings.channel("FL Red Split", Color.OrangeRed)
             End Get
         End Property
 
