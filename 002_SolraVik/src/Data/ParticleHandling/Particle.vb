@@ -20,7 +20,7 @@ Namespace Data.ParticleHandling
             maximize_between_zero_to_one
         End Enum
 
-        Private _id As Integer
+        Private ReadOnly _id As Integer
         Private _index As Integer
         Private ReadOnly _hardware As List(Of ChannelData_Hardware)
         Private ReadOnly _channels As ChannelData()
@@ -93,13 +93,10 @@ Namespace Data.ParticleHandling
             Return res
         End Function
 
-        Public Property ID As Integer
+        Public ReadOnly Property ID As Integer
             Get
                 Return _id
             End Get
-            Set(value As Integer)
-                _id = value
-            End Set
         End Property
 
         ''' <summary>Position in the particle list of the data file wrapper.</summary>
