@@ -207,4 +207,17 @@ Public Class DataFileTests
         File.WriteAllBytes(path, bytes.Take(100).ToArray())
         Assert.Throws(Of Runtime.Serialization.SerializationException)(Function() New DataFileWrapper(path, False))
     End Sub
+    <Fact>
+    Public Sub ParametersOfATwoPeakPulse()
+        Dim cs = Preset()
+        Dim ch As New ChannelData_Hardware(LogConversion.OriginalLog, New Single() {0, 10, 2, 10, 0, 0}, cs.channels(1), cs, 1.5F)
+        Assert.Equal(2.0F, ch(ChannelData.ParameterSelector.NumberOfCells))
+        Assert.Equal(2.0F, ch(ChannelData.ParameterSelector.Length))
+        Assert.Equal(6.0F, ch(ChannelData.ParameterSelector.SampleLength))
+        Assert.Equal(22.0F, ch(ChannelData.ParameterSelector.Total))
+        Assert.Equal(10.0F, ch(ChannelData.ParameterSelector.PeakValue))
+        Assert.Equal(2.0F, ch(ChannelData.ParameterSelector.CentreOfGravity))
+        Assert.Equal(1.5F, ch(ChannelData.ParameterSelector.TimeOfArrival))
+        Assert.Equal(ChannelData.ParameterSelector.FillFactor, ChannelData.getParameterFromName("Fill factor"))
+    End Sub
 End Class
