@@ -119,6 +119,7 @@ Namespace MeasurementSettings
         Public IIFParameters As New IIFParameters
         Public ExportSettings As New ExportSettings
 
+        <Browsable(False)>
         Public ReadOnly Property BlockSize_str As String
             Get
                 Return String.Format("{0} samples", BlockSize)
