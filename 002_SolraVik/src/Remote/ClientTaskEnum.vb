@@ -1,0 +1,8 @@
+Namespace Remote
+    Public Enum ClientTaskEnum
+        ls
+        receive
+        remove
+        send
+    End Enum
+End Namespace
