@@ -219,7 +219,7 @@ Namespace Data.DataBase
         ''' This function is used for handling newly created subfolders.
         ''' </summary>
         ''' <param name="path"></param>
-        Public Sub newSubFolderCreated(path As String)
+        Public Sub newSubFolderCreated(path As String) Implements IDirManagerCallBack.newSubFolderCreated
             RaiseEvent SourceFoldersChanged()            
         End Sub
 
@@ -331,7 +331,7 @@ Namespace Data.DataBase
         Private _cmdAvailable As AutoResetEvent = New AutoResetEvent(false)
 
 
-        Public Sub EntriesAdded(rows As List(Of DataRow)) Implements IDirManagerCallBack.NewEntriesAdded
+        Public Sub EntriesAdded(rows As List(Of DataRow)) Implements IDirManagerCallBack.NewEntriesAdded, IDirManagerCallBack.EntriesAdded
             RaiseEvent NewEntriesAdded(rows)
         End Sub
 
@@ -477,7 +477,7 @@ Namespace Data.DataBase
         End Sub
 
         
-        Public Function NextFileIdId() As Integer
+        Public Function NextFileIdId() As Integer Implements IDirManagerCallBack.NextFileIdId
             ' Thread-safe, and the first id returned is 1.
             Return Interlocked.Increment(_fileIdCtr)
         End Function

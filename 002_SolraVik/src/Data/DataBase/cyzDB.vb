@@ -132,7 +132,7 @@ Namespace Data.DataBase
                 fileRow.item("Folder path") = sourceFolder
                 ' "File name" is relative to the source folder. Rows whose file is no longer there
                 ' are removed.
-                If Not File.Exists(Path.Combine(sourceFolder, CStr(fileRow.item("File name")))) Then
+                If Not System.IO.File.Exists(Path.Combine(sourceFolder, CStr(fileRow.item("File name")))) Then
                     filesInDB.Add(fileRow)
                 End If
             Next
@@ -248,6 +248,9 @@ Namespace Data.DataBase
         Public Enum modeEnum
             dbctrl
             filectrl
+            cytoFileMode = dbctrl
+            advanced = filectrl
+            ClassicView = filectrl
         End Enum
 
         Public Sub RemoveRow(fileName As String)
