@@ -156,7 +156,7 @@ Namespace Data
         End Property
 
         ''' <summary>Sample volume pumped from the start of flushing to the end of acquisition, in µL.</summary>
-        <DisplayName("Pumped volume (µL)"), Category("Measurement")>
+        <DisplayName("Pumped volume (µL)"), Category("Measurement"), DataBase.Attributes.Format("0.00")>
         Public ReadOnly Property pumpedVolume As Double
             Get
                 Return MeasurementSettings.SamplePompSpeed * (MeasurementInfo.endAcquireTime - MeasurementInfo.startFlushTime)
@@ -164,7 +164,7 @@ Namespace Data
         End Property
 
         ''' <summary>Sample volume that passed during acquisition, in µL.</summary>
-        <DisplayName("Analyzed volume (µL)"), Category("Measurement")>
+        <DisplayName("Analyzed volume (µL)"), Category("Measurement"), DataBase.Attributes.Format("0.00")>
         Public ReadOnly Property analyzedVolume As Double
             Get
                 Return MeasurementSettings.SamplePompSpeed * MeasurementInfo.ActualMeasureTime
@@ -189,7 +189,7 @@ Namespace Data
             End Get
         End Property
 
-        <DisplayName("Concentration"), Category("Measurement")>
+        <DisplayName("Concentration"), Category("Measurement"), DataBase.Attributes.Format("0.00")>
         Public ReadOnly Property ActualConcentration As Double
             Get
                 Return Concentration(ConcentrationModeEnum.Automatic)

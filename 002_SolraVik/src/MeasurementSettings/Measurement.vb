@@ -40,7 +40,7 @@ Namespace MeasurementSettings
         Private _userRemarks As String
 
         ''' <summary>Samples per channel in one block read from the instrument.</summary>
-        <DisplayName("Block size"), Category("Measurement")>
+        <DisplayName("Block size"), Category("Measurement"), Data.DataBase.Attributes.InVisibleInDBControl(True)>
         Public Property BlockSize As Integer
             Get
                 Return _blockSize
@@ -61,7 +61,7 @@ Namespace MeasurementSettings
         End Property
 
         ''' <summary>Sample flow in µL/s.</summary>
-        <DisplayName("Flow rate (µL/s)"), Category("Measurement")>
+        <DisplayName("Flow rate (µL/s)"), Category("Measurement"), Data.DataBase.Attributes.Format("0.00")>
         Public Property SamplePompSpeed As Double
             Get
                 Return _samplePompSpeed
@@ -82,7 +82,7 @@ Namespace MeasurementSettings
             End Set
         End Property
 
-        <DisplayName("Remarks"), Category("Measurement")>
+        <DisplayName("User remarks"), Category("Measurement")>
         Public Property UserRemarks As String
             Get
                 Return _userRemarks

@@ -133,7 +133,7 @@ Namespace Data.DataBase
             _log.DebugFormat("UpdateSourceFolders(sourceFolders.Count={0})", sourceFolders.Count)
             
             'Add drones datacloud directory to source folders if not contained and if in LiveStream or AutoStream mode
-            If _client.Remotesettings.Mode <> SolraVik.Remote.Mode.OfflineMode AndAlso sourceFolders.findIndex(Function(nm) nm.Equals(Dirs.stdDataCloudDirPath, StringComparison.OrdinalIgnoreCase)) < 0 Then
+            If _client.Remotesettings.Mode <> SolraVik.Remote.Mode.OfflineMode AndAlso _client.Remotesettings.Mode <> SolraVik.Remote.Mode.NoRemote AndAlso sourceFolders.findIndex(Function(nm) nm.Equals(Dirs.stdDataCloudDirPath, StringComparison.OrdinalIgnoreCase)) < 0 Then
                 If Not Directory.Exists(Dirs.stdDataCloudDirPath) Then
                     Directory.CreateDirectory(Dirs.stdDataCloudDirPath)
                 End If
@@ -210,7 +210,7 @@ Namespace Data.DataBase
 
             ' The remote list is requested after the local folders are queued, and the reply comes
             ' back through the ls event.
-            If _client.Remotesettings.Mode <> SolraVik.Remote.Mode.OfflineMode Then
+            If _client.Remotesettings.Mode <> SolraVik.Remote.Mode.OfflineMode AndAlso _client.Remotesettings.Mode <> SolraVik.Remote.Mode.NoRemote Then
                 _client.RequestFileList()
             End If
         End Sub
@@ -233,7 +233,7 @@ Namespace Data.DataBase
 
 
         Public Sub updateRemote()
-            If RemoteClient.Remotesettings.Mode <> SolraVik.Remote.Mode.OfflineMode then
+            If RemoteClient.Remotesettings.Mode <> SolraVik.Remote.Mode.OfflineMode AndAlso RemoteClient.Remotesettings.Mode <> SolraVik.Remote.Mode.NoRemote then
                 _client.RequestFileList()
             End If
             
