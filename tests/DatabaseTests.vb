@@ -228,5 +228,11 @@ Public Class DatabaseTests
         Assert.Equal({Folder("a"), Path.Combine(Folder("a"), "sub"), Path.Combine(Folder("a"), "sub", "deeper")}.OrderBy(Function(s) s), result.OrderBy(Function(s) s))
         Assert.True(folders.folderAlreadyContained(Path.Combine(Folder("a"), "SUB").ToUpper()))
         Assert.False(folders.folderAlreadyContained(Folder("b")))
+        ' The folder's counts take in the files of its visible subfolders
+        IO.File.WriteAllText(Path.Combine(Folder("a"), "x.cyz"), "")
+        IO.File.WriteAllText(Path.Combine(Folder("a"), "sub", "deeper", "y.cyz"), "")
+        IO.File.WriteAllText(Path.Combine(Folder("a"), ".hidden", "z.cyz"), "")
+        Assert.Empty(folders.List(0).initAsync().Result)
+        Assert.Equal(2, folders.List(0).nFiles)
     End Sub
 End Class
