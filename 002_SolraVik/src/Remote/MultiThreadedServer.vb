@@ -85,7 +85,7 @@ Namespace Remote
                 If (DateDiff(DateInterval.Minute, servers(s).LastActivity, Now()) > 1 And servers(s).Initialised) Or Not servers(s).Connected Then
                     servers(s).Close()
                 End If
-                If servers(s).isBusy And servers(s).Connected Then
+                If servers(s).isBusy Then
                     servers2keep.Add(servers(s))
                 Else
                     RaiseEvent newTerminalTextMessage("Stopped server at port:" & servers(s).Port, True, Color.LimeGreen)

@@ -20,6 +20,9 @@ Namespace Remote
 
         Public Sub New(port As Short)
             _port = port
+            ' Listens at once: the port is handed to the client before connect runs on a worker.
+            tcpLis = New TcpListener(IPAddress.Any, _port)
+            tcpLis.Start()
         End Sub
 
 
@@ -29,8 +32,6 @@ Namespace Remote
         ''' <remarks></remarks>
         Public Sub connect()
             'Creates the connection
-            tcpLis = New TcpListener(IPAddress.Any, _port)
-            tcpLis.Start()
             Try
                 tcpclient = tcpLis.AcceptTcpClient
                 networkStream = tcpclient.GetStream
