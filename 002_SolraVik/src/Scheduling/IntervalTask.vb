@@ -100,13 +100,13 @@ Namespace Scheduling
                 'If a run hasn't been started and should have been started today
                 If Math.Abs(DateDiff(DateInterval.Day, Now, day_)) < 2 Then
 
-                    For Each hour In _HourList
+                    For Each hour As Integer In _HourList
                         Dim hour_ As Date = New Date(day_.Year, day_.Month, day_.Day, hour, 0, 0)
 
                         ' Only hours within 61 minutes of now are examined, so only runs in
                         ' roughly the next hour can block a shutdown.
                         If Math.Abs(DateDiff(DateInterval.Minute, Now, hour_)) < 61 Then
-                            For Each minute In _MinuteList
+                            For Each minute As Integer In _MinuteList
 
                                 Dim min_ As Date = New Date(day_.Year, day_.Month, day_.Day, hour, minute, 0)
 
