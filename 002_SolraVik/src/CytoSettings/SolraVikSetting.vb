@@ -1,0 +1,215 @@
+Namespace CytoSettings
+
+    ''' <summary>
+    ''' The configuration of one instrument: identity, channels, modules, timings and sensor limits. The
+    ''' presets in Machines fill it; data files carry a copy.
+    ''' </summary>
+    <Serializable>
+    Public Class SolraVikSetting
+
+        Public Enum WaterDetectionEnum
+            PICDirect
+            FTDI
+        End Enum
+
+#Region "Identity"
+        Public name As String
+        Public SerialNumber As String
+        Public HardwareNr As String
+        Public OldHardwareNrs As String()
+        Public machineName As String
+        Public Softwareversion As Integer
+        Public HighVoltageType As Machines.ElectronicType
+        Public machineConfigurationRelease As Serializing.Serializing.VersionTrackableClass
+#End Region
+
+#Region "Parts"
+        Public channels As channel()
+        Public digitalOutputs As digitalOutput()
+        Public PIC As PICSettings
+        Public iif As IIFSettings
+        Public CytoUSBSettings As CytoUSBSettings.CytoUSBSettings
+        Public SensorLimits As SensorHealthLimits
+        Public DCSamplePump As Calibration.SamplePump.DCSamplePump
+        Public samplePumpCalibration As Calibration.SamplePump.SamplePumpCalibrationData
+        Public StainingModule As StainingModuleSettings
+        Public BeadsOptions As BeadsModuleOptionsT
+        Public MultiSampler As NewMultiSamplerSettings
+        Public lowtabs As LowerTabs
+        Public BackFlushTimeMode As BackflushTimeModeType
+        Public WaterDetectionConnection As WaterDetectionEnum
+#End Region
+
+#Region "Flags"
+        Public hasBypassPinchValve, hasCurvature, hasDCSamplePump, hasDualLaserDistance, hasExtBatteryVoltageSensor As Boolean
+        Public hasExternalBatterie, hasExternalPinchValve, hasExternalPump, hasExternalSupply, HasExternalTrigger As Boolean
+        Public hasFJDataElectronics, hasImageAndFlow, hasPressureSensor, hasSeperateHighLowPMTs, hasSubmode, hasVref As Boolean
+        Public hasWaterDetectionSensor, isShallowSub, isSorter, hasGVModule, hasSheetPumpAdjust, hasSoftwareSubstractsLaserChannels As Boolean
+        Public ExternalTriggerIsPulse As Boolean
+
+        Public EnableHardwareConcentration, EnableIIFCamera, EnableCompressIIFImages, EnableSubmode, EnableWarmingUp, enableGPS As Boolean
+        Public EnableOverrideBeamWidth, EnableOverrideSampleCoreSpeed As Boolean
+        Public EnableAutoDeviceDetect, EnableAutoPowerSave, EnableAutoShutdownScheduleMode, EnableBackFlushScheduleMode As Boolean
+        Public EnableCameraBackgroundCalibration, EnableClearLogBeforeMeasurement, EnableContinuMode, EnableDetectorNoiseLevelDetection As Boolean
+        Public EnableExternalLogging, EnableExternalPump, EnableExternalTrigger, EnableGVModule, EnableLoggin, EnableSaveUnmatchedIIFFoto As Boolean
+        Public EnableSeperateUSBProgram, EnableShallowSubMode, EnableStopPumps, EnableVoice, ExternalSheathMode, DisableResetDSP As Boolean
+#End Region
+
+#Region "Optics, trigger, serial ports"
+        Public SampleCorespeed, LaserBeamWidth, sampleSpeedRatio, triggerlevelConstant, triggerlevelOffset, thresholdPCT, Vref_V As Double
+        Public OverrideLaserBeamWidth, OverrideSampleCoreSpeed As Single
+        Public DSPRecognizeString, DSPRS232FTDICode As String
+        Public DSPUseFTDICodeForRecognition As Boolean
+        Public comPortGPS, baudGPS As Integer
+#End Region
+
+#Region "Timings (seconds) and offsets"
+        Public LaserWarmingUpTime As Double
+        Public FlushTime, ExternalTriggerFeedbackLed, ExternalPumpTime_OverlapWithNormalFlush, State1SubModeTime, State2SubModeTime, State3SubModeTime As Integer
+        Public ExternalPumpTime, ManualBackflushTime, AutoPowerSafeTime, BuoyLifeTime, MaximumBuoyLifeTime, CheckIfEverythingIsOkTimerTextBox As Integer
+        Public HWCIntervalText, RealTimeDataViewTimerIntervalText, SeperateConcentrationText, FlushATime, CleaningFromSource1 As Integer
+        Public FlushBTime, CleaningFromSource2, CleaningFromSource3, FillingLoopTime, SampleToInjectorTime, PressurizingTime, shallowIntPressureMin As Double
+        Public OffsetInternalTemperature, OffsetInternalVoltage, OffsetPressure As Integer
+        Public TabSettingsFilePath As String
+#End Region
+
+        Private _hasaPIC As Boolean
+        Private _visualisationMode As ChannelAccessMode
+        <NonSerialized> Private _channelList As List(Of ChannelWrapper)
+        <NonSerialized> Private _mVTables As Dictionary(Of MeasurementSettings.LogConversion, Single())
+
+        Public Sub New()
+            SensorLimits = New SensorHealthLimits()
+        End Sub
+
+        Public Sub setHasPic(b As Boolean)
+            _hasaPIC = b
+        End Sub
+
+        Public ReadOnly Property hasaPIC As Boolean
+            Get
+                Return _hasaPIC
+            End Get
+        End Property
+
+        Public ReadOnly Property isSimulator As Boolean
+            Get
+                Return SerialNumber = "SIM"
+            End Get
+        End Property
+
+        Public ReadOnly Property GpsEnabled As Boolean
+            Get
+                Return enableGPS
+            End Get
+        End Property
+
+        Public Function getHasLowHighChannelChecks() As Boolean
+            Return channels IsNot Nothing AndAlso channels.Any(Function(c) c.hasLowCheck)
+        End Function
+
+#Region "Channel list"
+        Public Function getChannelVisualisationMode() As ChannelAccessMode
+            Return _visualisationMode
+        End Function
+
+        Public Sub setChannelVisualisationMode(m As ChannelAccessMode)
+            If m <> _visualisationMode Then
+                _visualisationMode = m
+                _channelList = Nothing
+            End If
+        End Sub
+
+        ''' <summary>
+        ''' The channels as the analysis sees them, ID = list position. In the user mode the visible hardware
+        ''' channels, with FWS L and FWS R of a curvature instrument joined into FWS and Curvature, a dual
+        ''' focus channel split into its left and right half, and a high/low sensitivity pair ("X HS", "X LS")
+        ''' of an instrument with separate high and low PMTs joined into a summed and a filtered channel.
+        ''' In Optical_debugging mode every visible hardware channel as it is.
+        ''' </summary>
+        Public ReadOnly Property ChannelList As List(Of ChannelWrapper)
+            Get
+                If _channelList Is Nothing Then _channelList = BuildChannelList()
+                Return _channelList
+            End Get
+        End Property
+
+        Private Function BuildChannelList() As List(Of ChannelWrapper)
+            Dim list As New List(Of ChannelWrapper)
+            If channels Is Nothing Then Return list
+            For i As Integer = 0 To channels.Length - 1
+                channels(i).HardwareIndex = i
+            Next
+            Dim userMode As Boolean = _visualisationMode <> ChannelAccessMode.Optical_debugging
+            Dim fwsL As Integer = Array.FindIndex(channels, Function(c) c.Channel_Type = ChannelTypesEnum.FWSL)
+            Dim fwsR As Integer = Array.FindIndex(channels, Function(c) c.Channel_Type = ChannelTypesEnum.FWSR)
+            Dim joinFws As Boolean = userMode AndAlso hasCurvature AndAlso fwsL >= 0 AndAlso fwsR >= 0
+            For i As Integer = 0 To channels.Length - 1
+                Dim c As channel = channels(i)
+                If Not c.visible Then Continue For
+                If joinFws AndAlso (i = fwsL OrElse i = fwsR) Then
+                    If i = Math.Min(fwsL, fwsR) Then
+                        list.Add(New ChannelWrapper(New VirtualFWSCurvatureChannelInfo(fwsL, fwsR), list.Count, LineTypeEnum.StraightLine))
+                        list.Add(New ChannelWrapper(New VirtualCurvatureChannelInfo(fwsL, fwsR), list.Count, LineTypeEnum.StraightLine))
+                    End If
+                ElseIf userMode AndAlso c.DualFocus Then
+                    list.Add(New ChannelWrapper(New VirtualDualFocusChannelInfo(c.name, c.color, VirtualChannelInfo.VirtualChannelType.DualFocusLeft, i), list.Count, LineTypeEnum.StraightLine))
+                    list.Add(New ChannelWrapper(New VirtualDualFocusChannelInfo(c.name, c.color, VirtualChannelInfo.VirtualChannelType.DualFocusRight, i), list.Count, LineTypeEnum.stripe))
+                ElseIf userMode AndAlso hasSeperateHighLowPMTs AndAlso c.name.EndsWith(" HS") Then
+                    Dim baseName As String = c.name.Substring(0, c.name.Length - 3)
+                    Dim lf As channel = channels.FirstOrDefault(Function(o) o.name = baseName & " LS")
+                    If lf Is Nothing Then
+                        list.Add(New ChannelWrapper(i, list.Count, c, LineTypeEnum.StraightLine))
+                    Else
+                        list.Add(New ChannelWrapper(New VirtualHFSummedChannelInfo(baseName, c.color, c, lf), list.Count, LineTypeEnum.StraightLine))
+                        list.Add(New ChannelWrapper(New VirtualLFFilteredChannelInfo(baseName, c.color, c, lf), list.Count, LineTypeEnum.stripe))
+                    End If
+                ElseIf userMode AndAlso hasSeperateHighLowPMTs AndAlso c.name.EndsWith(" LS") AndAlso channels.Any(Function(o) o.name = c.name.Substring(0, c.name.Length - 3) & " HS") Then
+                    ' joined with its HS partner above
+                Else
+                    list.Add(New ChannelWrapper(i, list.Count, c, LineTypeEnum.StraightLine))
+                End If
+            Next
+            Return list
+        End Function
+
+        Public Function getChannellistItem(i As Integer) As ChannelWrapper
+            Return ChannelList(i)
+        End Function
+
+        ''' <summary>
+        ''' The first channel of the list of this type, or Nothing.
+        ''' </summary>
+        Public Function getChannellistItemByType(t As ChannelTypesEnum) As ChannelWrapper
+            Return ChannelList.FirstOrDefault(Function(w) w.Channeltype = t)
+        End Function
+#End Region
+
+        ''' <summary>
+        ''' The millivolts of each raw ADC byte value (0…255) for a data conversion. The logarithmic
+        ''' conversions span four decades below the reference voltage (64 steps a decade); the linear
+        ''' ones divide the reference voltage in 256 steps, shifted down by 8 bits for the low range and
+        ''' by one bit less for each step up to the high range.
+        ''' </summary>
+        Public Function mV_lookupNew(c As MeasurementSettings.LogConversion) As Single()
+            If _mVTables Is Nothing Then _mVTables = New Dictionary(Of MeasurementSettings.LogConversion, Single())
+            Dim table As Single() = Nothing
+            If _mVTables.TryGetValue(c, table) Then Return table
+            Dim vrefmV As Double = If(Vref_V > 0, Vref_V, 2.5) * 1000
+            ReDim table(255)
+            For b As Integer = 0 To 255
+                Select Case c
+                    Case MeasurementSettings.LogConversion.OriginalLog, MeasurementSettings.LogConversion.Decade16_3bLog
+                        table(b) = CSng(vrefmV * Math.Pow(10, (b - 255) / 64.0))
+                    Case Else
+                        Dim shift As Integer = c - MeasurementSettings.LogConversion.Linear8Bit_low
+                        table(b) = CSng(b * vrefmV / 256 / Math.Pow(2, 8 - shift))
+                End Select
+            Next
+            _mVTables(c) = table
+            Return table
+        End Function
+
+    End Class
+
+End Namespace
