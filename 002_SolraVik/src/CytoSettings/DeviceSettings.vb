@@ -56,8 +56,8 @@ Namespace CytoSettings
             Me.ImageScaleMuPerPixel = imageScaleMuPerPixel
         End Sub
 
-        Public Sub New(triggerChannel As channel, laserEnergy As Double, minumumParticleSize As Integer, maximumParticleSize As Double, timeBaseAndCycle As UInteger, maxTriggers As Integer)
-            Me.TriggerChannel = triggerChannel
+        Public Sub New(channel As channel, laserEnergy As Double, minumumParticleSize As Integer, maximumParticleSize As Double, timeBaseAndCycle As UInteger, maxTriggers As Integer)
+            TriggerChannel = channel
         End Sub
     End Class
 

@@ -1,4 +1,4 @@
-Namespace CytoSettings
+﻿Namespace CytoSettings
 
 Partial Public Module Machines
     ''' <summary>
@@ -13,6 +13,8 @@ Partial Public Module Machines
         None
         Ruud
         V10
+        Garrinor
+        Hans
     End Enum
 
     ''' <summary>

@@ -1,4 +1,4 @@
-Imports Common.Utilities
+﻿Imports Common.Utilities
 
 Namespace CytoSettings
 
@@ -33,10 +33,10 @@ Namespace CytoSettings
                 s = Eijsden()
             ElseIf deviceName = LelystadII_HardwareNr Or deviceName = LelystadII_SerNr Then
                 s = LelystadII()
-            ElseIf deviceName = RWS_TBA_HardwareNr Or deviceName = RWS_TBA_SerNr Then
-                s = RWS_TBA()
+            ElseIf deviceName = DALDAVEL_TBA_HardwareNr Or deviceName = DALDAVEL_TBA_SerNr Then
+                s = DALDAVEL_TBA()
             ElseIf deviceName = Connecticut_HardwareNr Or deviceName = Connecticut_SerNr Then
-                s = Connecticut()
+                s = Galdera()
             ElseIf deviceName = FJTest1_HardwareNr Or deviceName = FJTest1_SerNr Then
                 s = FJTest1()
             ElseIf deviceName = FJTest2_HardwareNr Or deviceName = FJTest2_SerNr Then
@@ -52,9 +52,9 @@ Namespace CytoSettings
             ElseIf deviceName = EvdeRix_buoy_HardwareNr Or deviceName = EvdeRix_buoy_SerNr Then
                 s = EvdeRix_buoy()
             ElseIf deviceName = QingPu_SerNr Or deviceName = QingPu_HardwareNr Then
-                s = QingPu()
+                s = IxraNex()
             ElseIf deviceName = Valrito_HardwareNr Or deviceName = Valrito_SerNr Then
-                s = Valrito()
+                s = Javier()
             ElseIf deviceName = ZALBENIX_HardwareNr Or deviceName = ZALBENIX_SerNr Then
                 s = ZALBENIX()
             ElseIf deviceName = Melravan_HardwareNr Or deviceName = Melravan_SerNr Then
@@ -64,7 +64,7 @@ Namespace CytoSettings
             ElseIf deviceName = Melravan_Ralsaren_HardwareNr Or deviceName = Melravan_Ralsaren_SerNr Then
                 s = Melravan_Ralsaren()
             ElseIf deviceName = Zalvibex_HardwareNr Or deviceName = Zalvibex_SerNr Then
-                s = Zalvibex()
+                s = Lotty()
             ElseIf deviceName = Leon_HardwareNr Or deviceName = Leon_SerNr Then
                 s = Leon()
             ElseIf deviceName = MireTo_Demo_HardwareNr Or deviceName = MireTo_Demo_SerNr Then
@@ -116,7 +116,7 @@ Namespace CytoSettings
             ElseIf deviceName = MireTo_Xiamen_HardwareNr Or deviceName = MireTo_Xiamen_SerNr Then
                 s = MireTo_Xiamen()
             ElseIf deviceName = UVMon_HardwareNr Or deviceName = UVMon_SerNr Then
-                s = UVMon()
+                s = MelbeVex()
             ElseIf deviceName = Mellador_HardwareNr Or deviceName = Mellador_SerNr Then
                 s = Mellador()
             ElseIf deviceName = Welmelor_HardwareNr Or deviceName = Welmelor_SerNr Then
@@ -124,23 +124,23 @@ Namespace CytoSettings
             ElseIf deviceName = Jalrevan_HardwareNr Or deviceName = Jalrevan_SerNr Then
                 s = Jalrevan()
             ElseIf deviceName = BelteTra_HardwareNr Or deviceName = BelteTra_SerNr Then
-                s = BelteTra()
+                s = Bar_Dordeza()
             ElseIf deviceName = Jiangsu_HardwareNr Or deviceName = Jiangsu_SerNr Then
-                s = Jiangsu()
+                s = Zaltadex()
             ElseIf deviceName = Obrobex_HardwareNr Or deviceName = Obrobex_SerNr Then
                 s = Obrobex()
             ElseIf deviceName = ALTEREL_II_HardwareNr Or deviceName = ALTEREL_II_SerNr Then
                 s = ALTEREL_II()
             ElseIf deviceName = Tunesia_HardwareNr Or deviceName = Tunesia_SerNr Then
-                s = Tunesia()
+                s = Cysaza()
             ElseIf deviceName = LORDETEC_I_HardwareNr Or deviceName = LORDETEC_I_SerNr Then
                 s = LORDETEC_I()
             ElseIf deviceName = LORDETEC_II_HardwareNr Or deviceName = LORDETEC_II_SerNr Then
                 s = LORDETEC_II()
             ElseIf deviceName = Geneva_HardwareNr Or deviceName = Geneva_SerNr Then
-                s = Geneva()
+                s = Renbevik()
             ElseIf deviceName = Guangxi_HardwareNr Or deviceName = Guangxi_SerNr Then
-                s = Guangxi()
+                s = Garnetia()
             ElseIf deviceName = Forestry_HardwareNr Or deviceName = Forestry_SerNr Then
                 s = Forestry()
             ElseIf deviceName = Jalretro_HardwareNr Or deviceName = Jalretro_SerNr Then
@@ -150,11 +150,11 @@ Namespace CytoSettings
             ElseIf deviceName = CAEN_HardwareNr Or deviceName = CAEN_SerNr Then
                 ' The constants are named CAEN while the factory is Caen. Visual Basic names are
                 ' not case sensitive, so both refer to the same members.
-                s = Caen()
+                s = Renvolor()
             ElseIf deviceName = PRIDATO_HardwareNr Or deviceName = PRIDATO_SerNr Then
                 s = PRIDATO()
             ElseIf deviceName = Vienna_HardwareNr Or deviceName = Vienna_SerNr Then
-                s = Vienna()
+                s = Galmevia()
             ElseIf deviceName = ULCOII_HardwareNr Or deviceName = ULCOII_SerNr Then
                 s = ULCOII()
             ElseIf deviceName = VelrolorI_HardwareNr Or deviceName = VelrolorI_SerNr Then
@@ -162,7 +162,7 @@ Namespace CytoSettings
             ElseIf deviceName = VelrolorII_HardwareNr Or deviceName = VelrolorII_SerNr Then
                 s = VelrolorII()
             ElseIf deviceName = Nanjing_HardwareNr Or deviceName = Nanjing_SerNr Then
-                s = Nanjing()
+                s = Privonia()
             ElseIf deviceName = PRIRIRA_HardwareNr Or deviceName = PRIRIRA_SerNr Then
                 s = PRIRIRA()
             ElseIf deviceName = TALMEVEL_HardwareNr Or deviceName = TALMEVEL_SerNr Then
@@ -177,13 +177,13 @@ Namespace CytoSettings
             ElseIf deviceName = MELROVIA_HardwareNr Or deviceName = MELROVIA_SerNr Then
                 Return MELROVIA()
             ElseIf deviceName = ELNOREN_HardwareNr Or deviceName = ELNOREN_SerNr Then
-                Return ELNOREN()
+                Return CAFS()
             ElseIf deviceName = FENLEFEN_HardwareNr Or deviceName = FENLEFEN_SerNr Then
-                Return FENLEFEN()
+                Return PUCC()
             ElseIf deviceName = BELTARIX_HardwareNr Or deviceName = BELTARIX_SerNr Then
-                Return BELTARIX()
-            ElseIf deviceName = RwsMarkerMeer_HardwareNr Or deviceName = RwsMarkerMeer_SerNr Then
-                Return RwsMarkermeer()
+                Return MPIC()
+            ElseIf deviceName = DaldavelMarkerMeer_HardwareNr Or deviceName = DaldavelMarkerMeer_SerNr Then
+                Return DaldavelMarkermeer()
                 ' <<<<<<<<<<<<<<<<<<  COPY-PASTE POINT  >>>>>>>>>>>>>>>>>>>>>>>>>>>
             ElseIf deviceName = GeorgeDefault.HardwareNr OrElse deviceName = GeorgeDefault.SerialNumber Then
                 s = GeorgeDefault()

@@ -1,24 +1,40 @@
-Imports System.Drawing
+﻿Imports System.Drawing
 Imports System.IO.Ports
 
 Namespace CytoSettings
     Partial Public Module Machines
 
+        ' Indices into a preset's digital outputs and channels, for the presets below that name them.
+        Public Const DOBypassPinchValve As Integer = 0
+        Public Const DODSPReset As Integer = 5
+        Public Const DODSPSetup As Integer = 6
+        Public Const ChannelTrigger As Integer = 0
+        Public Const ChannelFWS_L As Integer = 1
+        Public Const ChannelFWS_R As Integer = 2
+        Public Const ChannelSWS As Integer = 3
+        Public Const ChannelFL1 As Integer = 4
+        Public Const ChannelFL2 As Integer = 5
+        Public Const ChannelFL3 As Integer = 6
+        Public Const ChannelDSP As Integer = 7
+        Public Const ChannelTrigger2 As Integer = 8
+        Public Const ChannelFL5 As Integer = 9
+        Public Const ChannelIIFTrigger As Integer = ChannelSWS
+
         ''' <summary>
-        ''' Builds the settings for a simulated instrument. It starts from Tunesia and, when
+        ''' Builds the settings for a simulated instrument. It starts from Cysaza and, when
         ''' SimulateSerialNumber names a known instrument, uses that instrument's settings instead,
         ''' so the simulator reproduces its channels and options.
         ''' </summary>
         Function Simulator() As SolraVikSetting
-            Dim Sim As SolraVikSetting = Tunesia()
+            Dim Sim As SolraVikSetting = Cysaza()
 
-            ' Nothing or an empty string means no instrument was chosen, and the Tunesia settings
+            ' Nothing or an empty string means no instrument was chosen, and the Cysaza settings
             ' are kept apart from the identity fields set at the end.
             If Not String.IsNullOrEmpty(SimulateSerialNumber) Then
                 Dim SN As SolraVikSetting = getCytoSettings(SimulateSerialNumber)
                 ' The lookup result is only taken when its SerialNumber or machineName equals the
                 ' requested text, so SimulateSerialNumber may hold either one. Any other result,
-                ' including Nothing, leaves Sim on Tunesia.
+                ' including Nothing, leaves Sim on Cysaza.
                 If SN IsNot Nothing AndAlso (SN.SerialNumber = SimulateSerialNumber OrElse SN.machineName = SimulateSerialNumber) Then
                     Sim = SN
                 End If
