@@ -1,0 +1,83 @@
+Imports SolraVik.CytoSettings
+Imports SolraVik.Calibration.SamplePump
+Imports Xunit
+
+Public Class SettingsTests
+
+    <Fact>
+    Public Sub LookupBySerialAndHardwareNumber()
+        Assert.Equal("Galdera", Machines.getCytoSettings(Machines.Galdera_SerNr).name)
+        Assert.Equal(Machines.Galdera_SerNr, Machines.getCytoSettings(Machines.Galdera_HardwareNr).SerialNumber)
+        ' The lookup names an instrument under another name than its preset.
+        Assert.Equal("Lotty", Machines.getCytoSettings(Machines.Zalvibex_HardwareNr).name)
+        Dim unknown = Machines.getCytoSettings(" NO-SUCH-UNIT ")
+        Assert.Equal("CS-0000-00", unknown.SerialNumber)
+        Assert.False(unknown.hasFJDataElectronics)
+    End Sub
+
+    <Fact>
+    Public Sub DefaultsDependOnTheElectronics()
+        Dim v10 = Machines.Defaults(Machines.ElectronicType.V10)
+        Assert.True(v10.hasFJDataElectronics)
+        Assert.True(v10.hasaPIC)
+        Assert.False(v10.EnableHardwareConcentration)
+        Assert.Equal(DirectCast(digitalOutput.DI_Type.PinchValveBypass, Object), v10.digitalOutputs(0).type)
+        Dim garrinor = Machines.Defaults(Machines.ElectronicType.Garrinor)
+        Assert.False(garrinor.hasaPIC)
+        Assert.True(garrinor.EnableHardwareConcentration)
+    End Sub
+
+    <Fact>
+    Public Sub ChannelListJoinsCurvatureChannelsInTheUserMode()
+        Dim s = Machines.Galraren()
+        Assert.Equal({"FWS", "Curvature", "SWS", "FL Yellow", "FL Orange", "FL Red"}, s.ChannelList.Select(Function(w) w.Description).ToArray())
+        Assert.Equal(Enumerable.Range(0, 6), s.ChannelList.Select(Function(w) w.ID))
+        Assert.Null(s.getChannellistItemByType(ChannelTypesEnum.FWSL))
+        Assert.Equal(4, s.getChannellistItemByType(ChannelTypesEnum.FLYellow).HW_channel_id)
+
+        s.setChannelVisualisationMode(ChannelAccessMode.Optical_debugging)
+        Assert.Equal(1, s.getChannellistItemByType(ChannelTypesEnum.FWSL).HW_channel_id)
+        Assert.Equal(6, s.ChannelList.Count)
+        Assert.True(s.ChannelList.All(Function(w) w.IsHWChannel))
+    End Sub
+
+    <Fact>
+    Public Sub DualFocusChannelIsSplitInHalves()
+        Dim names = Machines.Melravan_Ralsaren().ChannelList.Select(Function(w) w.Description).ToList()
+        Assert.Equal(2, names.Where(Function(n) n.EndsWith(" left") OrElse n.EndsWith(" right")).Count())
+    End Sub
+
+    <Fact>
+    Public Sub SettingsSaveAndLoadBack()
+        Dim path = IO.Path.GetTempFileName()
+        Try
+            Dim s = Machines.Galdera()
+            Dim count = s.ChannelList.Count
+            SolraVik.Serializing.SaveToFile(path, s)
+            Dim back = SolraVik.Serializing.loadFromFile(Of SolraVikSetting)(path)
+            Assert.Equal(s.SerialNumber, back.SerialNumber)
+            Assert.Equal(s.channels.Select(Function(c) c.name), back.channels.Select(Function(c) c.name))
+            Assert.Equal(count, back.ChannelList.Count)
+            Assert.False(back.machineConfigurationRelease.needsUpgrade(s.machineConfigurationRelease))
+        Finally
+            IO.File.Delete(path)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DCSamplePumpCalibrationAndItsAge()
+        ' 10 rounds of 5 µL; one round takes 1 s at speed byte 200 and 2 s at 228.
+        Dim points = {New DCSamplePumpHallMeasurements(0, 0), New DCSamplePumpHallMeasurements(200, 1.0), New DCSamplePumpHallMeasurements(228, 2.0)}
+        Dim pump As New DCSamplePump(10, 50, Date.Now.AddDays(-400), points)
+        Assert.True(pump.IsReallyCalibrated)
+        Assert.Equal(5.0 / 56, pump.Constante, 6)
+        Assert.Equal(0.0, pump.getFlowSpeed(0))
+
+        Dim m As New SolraVik.MeasurementSettings.Measurement() With {.CytoSettings = Machines.Defaults(Machines.ElectronicType.V10)}
+        m.CytoSettings.DCSamplePump = pump
+        Assert.NotEqual("", sensorChecks.SamplePumpCalibrationOK(m))
+        m.CytoSettings.DCSamplePump = New DCSamplePump(10, 50, Date.Now, points)
+        Assert.Equal("", sensorChecks.SamplePumpCalibrationOK(m))
+    End Sub
+
+End Class
