@@ -4,7 +4,7 @@ Public Class PlotTest
 
     Private Sub PlotTest_Load(sender As Object, e As EventArgs) Handles Me.Load
         ' Default instrument, so the plot is usable before any file is opened.
-        CytoScatterPlot3D1.Init(SolraVik.CytoSettings.Machines.Jacobsen(), False)
+        CytoScatterPlot3D1.Init(SolraVik.CytoSettings.Machines.Defaults(SolraVik.CytoSettings.Machines.ElectronicType.Garrinor), False)
     End Sub
 
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click

@@ -1,0 +1,2 @@
+''' <summary>A method without arguments, posted to the control's thread.</summary>
+Public Delegate Sub VoidHandler()
