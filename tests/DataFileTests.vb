@@ -27,7 +27,7 @@ Public Class DataFileTests
         Return Machines.getCytoSettings(Machines.Galdera_SerNr)
     End Function
 
-    Private Function NewDataFile(cs As SolraVikSetting, nParticles As Integer) As DataFile
+    Friend Function NewDataFile(cs As SolraVikSetting, nParticles As Integer) As DataFile
         Dim m As New Measurement With {.BlockSize = 4096, .SamplePompSpeed = 2.0, .SegmentedDatafile = True, .UserRemarks = "test"}
         m.ChannelDataConversion = Enumerable.Repeat(LogConversion.OriginalLog, cs.channels.Length).ToArray()
         Dim mi As New MeasurementInfo With {.MeasurementStart = _start, .ActualMeasureTime = 10, .NumberofSavedParticles = nParticles, .NumberofParticles_smartTriggered = nParticles}
@@ -35,7 +35,7 @@ Public Class DataFileTests
     End Function
 
     ''' <summary>Pulses of different length and height, with IDs 100, 101, ...; the one with ID 102 has an image.</summary>
-    Private Function MakeParticles(df As DataFile, n As Integer) As List(Of Particle)
+    Friend Function MakeParticles(df As DataFile, n As Integer) As List(Of Particle)
         Dim res As New List(Of Particle)
         For i = 0 To n - 1
             Dim p = Generator.generateParticleFj(20 + 7 * i, 50 + 40 * i, df.SolraVikSetting, df.MeasurementSettings)
@@ -56,7 +56,7 @@ Public Class DataFileTests
         Return res
     End Function
 
-    Private Function SaveSegmented(path As String, df As DataFile, particles As List(Of Particle)) As SegmentedDataFileHeader
+    Friend Function SaveSegmented(path As String, df As DataFile, particles As List(Of Particle)) As SegmentedDataFileHeader
         Using saver As New SynchDataSegmentSaver(path)
             Dim parts As New BigDataProcessor(DataSegmentType.ParticleData, 2, saver)
             Dim images As New BigDataProcessor(DataSegmentType.IIFParticleData, 2, saver)
