@@ -241,4 +241,67 @@ Public Class SetsTests
         Assert.Equal(64, back.HistogramPlots.Single().NumberOfBins)
         Assert.True(back.HistogramPlots.Single().LogScale)
     End Sub
+    ''' <summary>A CytoComp 3 workspace: sets of the instrument, exclusive flag, one preset plot (FWS length vs total) with a rectangle and an x-range gate.</summary>
+    Private Function WriteCC3Workspace(gateTypeA As String, lo As Double, hi As Double, ylo As Double) As String
+        Dim ds As New DataSet("Workspace")
+        Dim dev = ds.Tables.Add(Machines.Galdera_SerNr)
+        dev.Columns.Add("name")
+        dev.Columns.Add("color")
+        dev.Rows.Add("Default (all)", "DarkGray")
+        dev.Rows.Add("SetA", "Red")
+        dev.Rows.Add("SetB", "Blue")
+        Dim ex = ds.Tables.Add("EXCLUSIVE")
+        ex.Columns.Add("exclusive", GetType(Boolean))
+        ex.Rows.Add(True)
+        Dim plot = ds.Tables.Add("type FWS-LEN")
+        plot.Columns.Add("xlabel")
+        plot.Columns.Add("ylabel")
+        plot.Columns.Add("xlog", GetType(Boolean))
+        plot.Columns.Add("ylog", GetType(Boolean))
+        plot.Rows.Add("FWS length", "FWS total", False, True)
+        For Each t In {ds.Tables.Add("FWS-LEN,SetA"), ds.Tables.Add("FWS-LEN,SetB")}
+            t.Columns.Add("type")
+            t.Columns.Add("x", GetType(Double))
+            t.Columns.Add("y", GetType(Double))
+        Next
+        ds.Tables("FWS-LEN,SetA").Rows.Add(gateTypeA, lo, ylo)
+        ds.Tables("FWS-LEN,SetA").Rows.Add(gateTypeA, hi, 1.0E+30)
+        ds.Tables("FWS-LEN,SetB").Rows.Add("HOR", lo, 0)
+        ds.Tables("FWS-LEN,SetB").Rows.Add("HOR", hi, 0)
+        Dim file = Path.Combine(_dir, "cc3.xml")
+        ds.WriteXml(file, XmlWriteMode.WriteSchema)
+        Return file
+    End Function
+
+    <Fact>
+    Public Sub CC3WorkspaceXmlImportsItsSets()
+        Dim fws = _cs.getChannellistItemByType(ChannelTypesEnum.FWS)
+        Dim len = _dfw.SplittedParticles.Select(Function(p) p.ChannelData(fws.ID)(ChannelData.ParameterSelector.Length)).ToArray()
+        Dim tot = _dfw.SplittedParticles.Select(Function(p) p.ChannelData(fws.ID)(ChannelData.ParameterSelector.Total)).ToArray()
+        Dim lo = len(2) - 0.5, hi = len(6) + 0.5, ylo = tot(4) - 0.5
+        Dim inRange = Enumerable.Range(0, 10).Where(Function(i) lo <= len(i) AndAlso len(i) <= hi).ToArray()
+        Dim inRect = inRange.Where(Function(i) tot(i) >= ylo).ToArray()
+        Assert.NotEmpty(inRect)
+        Assert.NotEqual(inRange.Length, inRect.Length)
+        Assert.NotEqual(10, inRange.Length)
+        Dim file = WriteCC3Workspace("RECT", lo, hi, ylo)
+
+        Dim ws = Workspace.Load(file, _dfw)
+        Assert.Equal(Machines.Galdera_SerNr, ws.OriginalMachine)
+        Assert.True(ws.Sets.ExclusiveSets)
+        Assert.Equal({"Default (all)", "SetA", "SetB"}, ws.Sets.Select(Function(s) s.Name))
+        Assert.Equal(Color.Red, ws.Sets(1).colorOfSet)
+        Assert.Equal(Enumerable.Range(0, 10), ws.Sets(0).ParticleIndices)
+        Assert.Equal(inRect, ws.Sets(1).ParticleIndices)
+        Assert.Equal(inRange, ws.Sets(2).ParticleIndices)
+        Dim plotDef = ws.Dotplots.Single()
+        Assert.True(plotDef.xAxis = New SingleAxis(fws, ChannelData.ParameterSelector.Length, _cs))
+        Assert.True(plotDef.yAxis.isLog AndAlso Not plotDef.xAxis.isLog)
+    End Sub
+
+    <Fact>
+    Public Sub CC3WorkspaceWithAnUnknownGateTypeFails()
+        Dim file = WriteCC3Workspace("ELLIPSE", 1, 2, 0)
+        Assert.Throws(Of CC3WorkspaceReader.GateNotSupportedException)(Function() New CC3WorkspaceReader(file, _dfw))
+    End Sub
 End Class
