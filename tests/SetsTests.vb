@@ -203,10 +203,10 @@ Public Class SetsTests
 
     <Fact>
     Public Sub SetLibraryWithAnUnknownChannelFailsToLoad()
-        Dim file = Path.Combine(_dir, "library.xml")
-        SetsList.XmlSerialize(SampleSets(), _cs, file)
-        File.WriteAllText(file, File.ReadAllText(file).Replace("Channel=""" & _cs.ChannelList(1).ChannelInfo.name & """", "Channel=""no such channel"""))
-        Assert.Throws(Of SolraVikDoesNotHaveThisChannelException)(Function() SetsList.XmlDeSerialize(_cs, file))
+        Dim libFile = Path.Combine(_dir, "library.xml")
+        SetsList.XmlSerialize(SampleSets(), _cs, libFile)
+        File.WriteAllText(libFile, File.ReadAllText(libFile).Replace("Channel=""" & _cs.ChannelList(1).ChannelInfo.name & """", "Channel=""no such channel"""))
+        Assert.Throws(Of SolraVikDoesNotHaveThisChannelException)(Function() SetsList.XmlDeSerialize(_cs, libFile))
     End Sub
 
     <Fact>
