@@ -1,4 +1,4 @@
-Imports SolraVik.CytoSettings
+﻿Imports SolraVik.CytoSettings
 Imports SolraVik.Data.ParticleHandling.Channel
 Imports SolraVik.Data.SegmentedData
 Imports SolraVik.MeasurementSettings
@@ -168,6 +168,11 @@ Namespace Data.ParticleHandling
                 Return _channels.Count(Function(c) c.Information IsNot Nothing AndAlso c.Information.visible)
             End Get
         End Property
+
+        ''' <summary>The value of this particle on a plot axis.</summary>
+        Public Function getDataForAxis(axis As Analysis.Axis) As Single
+            Return axis.GetValue(Me)
+        End Function
 
         ''' <summary>The first channel data (ChannelList order) of the given channel type.</summary>
         Public Function getChannelByType(t As ChannelTypesEnum) As ChannelData
