@@ -12,7 +12,7 @@ Public Class FreeformGateBuilder
         MyBase.New(selset, graph)
     End Sub
 
-    Public Overrides Function getGate(ByVal xAxis As Axis, ByVal yAxis As Axis) As Gate
+    Public Overrides Function getGate(ByVal xAxis As SolraVik.Data.Analysis.Axis, ByVal yAxis As SolraVik.Data.Analysis.Axis) As Gate
         Return New FreeFormGate(xAxis, yAxis, _pathPoints)
     End Function
 End Class

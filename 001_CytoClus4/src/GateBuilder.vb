@@ -27,7 +27,7 @@ Public MustInherit Class GateBuilder
 
     Public MustOverride Sub addPoint(ByVal loc As System.Drawing.Point, ByVal temporary As Boolean)
 
-    Public MustOverride Function getGate(ByVal xAxis As Axis, ByVal yAxis As Axis) As Gate
+    Public MustOverride Function getGate(ByVal xAxis As SolraVik.Data.Analysis.Axis, ByVal yAxis As SolraVik.Data.Analysis.Axis) As Gate
 
     Public Sub draw(ByVal g As Graphics)
         If _bitmap IsNot Nothing Then

@@ -12,8 +12,8 @@ Public MustInherit Class GateMover
 
     Private _disposed As Boolean
     Protected ReadOnly _graph As ZedGraphControlEx
-    Protected ReadOnly _xAxis As Axis
-    Protected ReadOnly _yAxis As Axis
+    Protected ReadOnly _xAxis As SolraVik.Data.Analysis.Axis
+    Protected ReadOnly _yAxis As SolraVik.Data.Analysis.Axis
     Private ReadOnly _markerBrush As SolidBrush
     Private ReadOnly _outlineBrush As SolidBrush
     Private ReadOnly _fillBrush As SolidBrush
@@ -28,7 +28,7 @@ Public MustInherit Class GateMover
     Public MustOverride Function GetOriginalGate() As Gate
     Public MustOverride Function GetCurrentGate() As Gate
 
-    Protected Sub New(ByVal graph As ZedGraphControl, ByVal xAxis As Axis, ByVal yAxis As Axis, ByVal color As Color, ByVal alpha As Integer)
+    Protected Sub New(ByVal graph As ZedGraphControl, ByVal xAxis As SolraVik.Data.Analysis.Axis, ByVal yAxis As SolraVik.Data.Analysis.Axis, ByVal color As Color, ByVal alpha As Integer)
         _graph = graph
         _xAxis = xAxis
         _yAxis = yAxis
@@ -43,7 +43,7 @@ Public MustInherit Class GateMover
     ''' only when its Axis is this very xAxis instance; any other axis goes to the Y mover. Gate
     ''' types with no mover throw NotSupportedException.
     ''' </summary>
-    Public Shared Function Create(ByVal gateDef As Gate, ByVal xAxis As Axis, ByVal yaxis As Axis, ByVal graph As ZedGraphControl, ByVal color As Color, ByVal alpha As Integer) As GateMover
+    Public Shared Function Create(ByVal gateDef As Gate, ByVal xAxis As SolraVik.Data.Analysis.Axis, ByVal yaxis As SolraVik.Data.Analysis.Axis, ByVal graph As ZedGraphControl, ByVal color As Color, ByVal alpha As Integer) As GateMover
         Select Case gateDef.Type
             Case GateType.RangeGate
                 Dim range As RangeGate = DirectCast(gateDef, RangeGate)

@@ -14,7 +14,7 @@ Public Class GateMover_FreeForm
     Protected _startMoveMarker As Integer
     Private ReadOnly _originalGate As FreeFormGate
 
-    Public Sub New(ByVal gt As FreeFormGate, ByVal xAxis As Axis, ByVal yAxis As Axis, ByVal graph As ZedGraphControl, color As Color, alpha As Integer)
+    Public Sub New(ByVal gt As FreeFormGate, ByVal xAxis As SolraVik.Data.Analysis.Axis, ByVal yAxis As SolraVik.Data.Analysis.Axis, ByVal graph As ZedGraphControl, color As Color, alpha As Integer)
         MyBase.New(graph, xAxis, yAxis, color, alpha)
         _gate = gt
         _originalGate = New FreeFormGate(gt)

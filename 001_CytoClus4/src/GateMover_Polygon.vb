@@ -15,7 +15,7 @@ Public Class GateMover_Polygon
     Protected _startMoveMarker As Integer
     Private ReadOnly _originalGate As PolygonGate
 
-    Public Sub New(ByVal gt As PolygonGate, ByVal xAxis As Axis, ByVal yAxis As Axis, ByVal graph As ZedGraphControl, color As Color, alpha As Integer)
+    Public Sub New(ByVal gt As PolygonGate, ByVal xAxis As SolraVik.Data.Analysis.Axis, ByVal yAxis As SolraVik.Data.Analysis.Axis, ByVal graph As ZedGraphControl, color As Color, alpha As Integer)
         MyBase.New(graph, xAxis, yAxis, color, alpha)
         _gate = gt
         ' GetOriginalGate returns this instance built at construction, while _gate itself is

@@ -945,7 +945,7 @@ Partial Public Class MainWindow
         Dim result As ctrlCytoDB.checkFileResult = _databaseView.checkSelectedFilesFromSameInstrument(_wsc)
         If result = ctrlCytoDB.checkFileResult.FilesNotLoaded Then
             MsgBox("One or more of the selected files have not been processed yet by the database. Please wait untill all files are processed, and try again")
-        ElseIf result = ctrlCytoDB.checkFileResult.FilesFromDifferentInstruments Then
+        ElseIf result = ctrlCytoDB.checkFileResult.FilesDifferent Then
             MsgBox("Files from different instruments are selected. Processing files from different instruments in one batch is not supported.")
         Else
             If _databaseView.SelectedFiles.Count = 0 Then

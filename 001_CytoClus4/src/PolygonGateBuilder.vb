@@ -73,7 +73,7 @@ Public Class PolygonGateBuilder
         End If
     End Function
 
-    Public Overrides Function getGate(ByVal xAxis As Axis, ByVal yAxis As Axis) As Gate
+    Public Overrides Function getGate(ByVal xAxis As SolraVik.Data.Analysis.Axis, ByVal yAxis As SolraVik.Data.Analysis.Axis) As Gate
         Return New PolygonGate(xAxis, yAxis, _pathPoints)
     End Function
 End Class

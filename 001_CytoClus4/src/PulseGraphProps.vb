@@ -15,8 +15,8 @@ Public Class PulseGraphProps
     ''' </summary>
     <Category("Particle viewer settings")>
     <DisplayName("Anti-aliasing (curves)")>
-    <Configuration.UserScopedSettingAttribute()>
-    <Configuration.DefaultSettingValueAttribute("true")>
+    <System.Configuration.UserScopedSettingAttribute()>
+    <System.Configuration.DefaultSettingValueAttribute("true")>
     Public Property CurvesAntiAliasing() As Boolean
         Get
             Return CBool(Me("CurvesAntiAliasing"))
@@ -29,9 +29,9 @@ Public Class PulseGraphProps
 
     <Category("Particle viewer settings")>
     <DisplayName("Line smoothing")>
-    <Configuration.UserScopedSettingAttribute()>
+    <System.Configuration.UserScopedSettingAttribute()>
     <[ReadOnly](True)>
-    <Configuration.DefaultSettingValueAttribute("0.01")>
+    <System.Configuration.DefaultSettingValueAttribute("0.01")>
     Public Property SmoothTension() As Single
         Get
             ' ReadOnly only blocks editing in a property grid. Code can still set the value.
@@ -44,8 +44,8 @@ Public Class PulseGraphProps
 
     <Category("Particle viewer settings")>
     <DisplayName("Show lengths label")>
-    <Configuration.UserScopedSettingAttribute()>
-    <Configuration.DefaultSettingValueAttribute("True")>
+    <System.Configuration.UserScopedSettingAttribute()>
+    <System.Configuration.DefaultSettingValueAttribute("True")>
     Public Property ShowLLabel() As Boolean
         Get
             Return CBool(Me("ShowLLabel"))
@@ -56,8 +56,8 @@ Public Class PulseGraphProps
     End Property
     <Category("Particle viewer settings")>
     <DisplayName("Base dimension for scaling (cm)")>
-    <Configuration.UserScopedSettingAttribute()>
-    <Configuration.DefaultSettingValueAttribute("2.362204724409449")>
+    <System.Configuration.UserScopedSettingAttribute()>
+    <System.Configuration.DefaultSettingValueAttribute("2.362204724409449")>
     Public Property Basedimension() As Double
         Get
             ' The value is stored in inches and shown in centimetres. The default of 2.3622 inches
@@ -70,8 +70,8 @@ Public Class PulseGraphProps
     End Property
     <Category("Particle viewer settings")>
     <DisplayName("Show image thumbnail")>
-    <Configuration.UserScopedSettingAttribute()>
-    <Configuration.DefaultSettingValueAttribute("True")>
+    <System.Configuration.UserScopedSettingAttribute()>
+    <System.Configuration.DefaultSettingValueAttribute("True")>
     Public Property ShowIIFThumb() As Boolean
         Get
             Return CBool(Me("ShowIIFThumb"))
@@ -82,8 +82,8 @@ Public Class PulseGraphProps
     End Property
     <Category("Particle viewer settings")>
     <DisplayName("Show arrival time")>
-    <Configuration.UserScopedSettingAttribute()>
-    <Configuration.DefaultSettingValueAttribute("False")>
+    <System.Configuration.UserScopedSettingAttribute()>
+    <System.Configuration.DefaultSettingValueAttribute("False")>
     Public Property ShowArrivalTime() As Boolean
         Get
             Return CBool(Me("ShowArrivalTime"))

@@ -50,7 +50,7 @@ Public Class RangeXGateBuilder
         End If
     End Sub
 
-    Public Overrides Function getGate(ByVal xAxis As Axis, ByVal yAxis As Axis) As Gate
+    Public Overrides Function getGate(ByVal xAxis As SolraVik.Data.Analysis.Axis, ByVal yAxis As SolraVik.Data.Analysis.Axis) As Gate
         ' Min and Max make dragging right-to-left give the same range. A second valid point is
         ' needed; after only the first click the list has one entry.
         Return New RangeGate(xAxis, Math.Min(_pathPoints(0).X, _pathPoints(1).X), Math.Max(_pathPoints(0).X, _pathPoints(1).X))

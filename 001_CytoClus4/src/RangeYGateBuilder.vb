@@ -51,7 +51,7 @@ Public Class RangeYGateBuilder
     End Sub
 
 
-    Public Overrides Function getGate(ByVal xAxis As Axis, ByVal yAxis As Axis) As Gate
+    Public Overrides Function getGate(ByVal xAxis As SolraVik.Data.Analysis.Axis, ByVal yAxis As SolraVik.Data.Analysis.Axis) As Gate
         ' Min and Max make the drag direction irrelevant. A second valid point is needed, or index
         ' 1 does not exist.
         Return New RangeGate(yAxis, Math.Min(_pathPoints(0).Y, _pathPoints(1).Y), Math.Max(_pathPoints(0).Y, _pathPoints(1).Y))

@@ -55,7 +55,7 @@ Public Class RectangleGateBuilder
     End Sub
 
 
-    Public Overrides Function getGate(ByVal xAxis As Axis, ByVal yAxis As Axis) As Gate
+    Public Overrides Function getGate(ByVal xAxis As SolraVik.Data.Analysis.Axis, ByVal yAxis As SolraVik.Data.Analysis.Axis) As Gate
         Return New RectangleGate(xAxis, yAxis, _pathPoints(0).X, _pathPoints(1).X, _pathPoints(1).Y, _pathPoints(0).Y)
     End Function
 End Class

@@ -64,7 +64,7 @@ Public Class StatisticsDataModel
                 AddSetsInfo(_wf.Sets, _table, _barData)
             Catch ex As Exception
                 _log.Error("Error adding datasets!", ex)
-                MessageBox.Show($"Could not add data sets to the statisticsview: {ex.Message}", "Statistics View Error", MessageBoxButton.OK, MessageBoxImage.Error)
+                System.Windows.MessageBox.Show($"Could not add data sets to the statisticsview: {ex.Message}", "Statistics View Error", System.Windows.MessageBoxButton.OK, System.Windows.MessageBoxImage.Error)
             End Try
         Else   'Scatter data removed, or new scattergram selected with no data
             ' Unregister from the previous work file so it no longer calls back into this model.
@@ -86,7 +86,7 @@ Public Class StatisticsDataModel
             AddSetsInfo(_wf.Sets, _table, _barData)
         Catch ex As Exception
             _log.Error("Error adding datasets!", ex)
-            MessageBox.Show($"Could not add data sets to the statisticsview: {ex.Message}", "Statistics View Error", MessageBoxButton.OK, MessageBoxImage.Error)
+            System.Windows.MessageBox.Show($"Could not add data sets to the statisticsview: {ex.Message}", "Statistics View Error", System.Windows.MessageBoxButton.OK, System.Windows.MessageBoxImage.Error)
         End Try
 
         ' Only Table is announced. The bar chart is refreshed by InvalidatePlot inside
@@ -168,7 +168,7 @@ Public Class StatisticsDataModel
                 End If
             Catch ex As Exception
                 _log.Error("Error adding set", ex)
-                MessageBox.Show($"Could not add set '{st.Name}' to the statistics view: {ex.Message}", "Statistics View Error", MessageBoxButton.OK, MessageBoxImage.Error)
+                System.Windows.MessageBox.Show($"Could not add set '{st.Name}' to the statistics view: {ex.Message}", "Statistics View Error", System.Windows.MessageBoxButton.OK, System.Windows.MessageBoxImage.Error)
             End Try
 
 

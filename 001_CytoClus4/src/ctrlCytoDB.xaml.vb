@@ -27,7 +27,7 @@ Public Class ctrlCytoDB
     ''' Starts signalled, so the busy label appears right after busyLabelAnimator starts and stays
     ''' for at least 5 s.
     ''' </summary>
-    Private _busyLabel As New Threading.ManualResetEvent(True)
+    Private _busyLabel As New System.Threading.ManualResetEvent(True)
     Private _cytoDatatable As DataTable
     'The fastest way to reference to a row in a datatable is to use an index to the row, however, the rows are unsorted in the database 
     Private _tableIdx As Dictionary(Of String, Integer)
@@ -213,10 +213,10 @@ Public Class ctrlCytoDB
                              Sub()
                                  lblDBBusy.Visibility = Visibility.Visible
                              End Sub)
-                         Threading.Thread.Sleep(5000)
+                         System.Threading.Thread.Sleep(5000)
                          Do While _busyLabel.WaitOne(0)
                              _busyLabel.Reset()
-                             Threading.Thread.Sleep(5000)
+                             System.Threading.Thread.Sleep(5000)
                          Loop
                          Dispatcher.BeginInvoke(
                              Sub()

@@ -39,7 +39,7 @@ Public Class ctrlSensorChecks
             ' looked up by the check's name.
             If res.checkResults(i) = CheckResultEnum.Ok Then
                 checksGridView.Rows.Add(res.performedChecks(i), My.Resources.tick)
-            ElseIf res.checkResults(i) = CheckResultEnum.NotOkay Then
+            ElseIf res.checkResults(i) = CheckResultEnum.FAULT Then
                 checksGridView.Rows.Add(res.performedChecks(i) & ": " & res.errorMessage(res.performedChecks(i)), My.Resources.cross)
                 ' Cells(1) is the icon column; only that cell is tinted.
                 checksGridView.Rows(checksGridView.Rows.Count - 1).Cells(1).Style.BackColor = Drawing.Color.PaleVioletRed
@@ -48,8 +48,8 @@ Public Class ctrlSensorChecks
                 checksGridView.Rows(checksGridView.Rows.Count - 1).Cells(1).Style.BackColor = Drawing.Color.PaleTurquoise
             End If
         Next
-        ' Warnings still count as ok; only a NotOkay overall result clears the flag.
-        _isOk = Not (res.isOkay = CheckResultEnum.NotOkay)
+        ' Warnings still count as ok; only a FAULT overall result clears the flag.
+        _isOk = Not (res.isOkay = CheckResultEnum.FAULT)
 
         'Add Image matching cytoUsby version check
         If (datafile.MeasurementSettings.IIFCheck AndAlso datafile.IsBadImageMatchingCytoUsbVersion) Then
