@@ -136,6 +136,25 @@ Public Class DataFileTests
     End Sub
 
     <Fact>
+    Public Sub RawParticleProviderReadsSegmentBySegmentWithImages()
+        Dim df = NewDataFile(Preset(), 5)
+        df.MeasurementSettings.IIFCheck = True
+        Dim path = IO.Path.Combine(_dir, "raw.cyz")
+        SaveSegmented(path, df, MakeParticles(df, 5))
+        Dim provider As New RawParticleProvider(New DataFileWrapper(path, False), path)
+        Dim rp As RawParticle = Nothing, irp As RawIIFParticle = Nothing
+        Dim ids As New List(Of Integer), imaged As New List(Of Integer)
+        While provider.GetNext(rp, irp)
+            ids.Add(rp.ID)
+            If irp IsNot Nothing Then imaged.Add(irp.ID)
+        End While
+        Assert.Equal({100, 101, 102, 103, 104}, ids)
+        Assert.Equal({102}, imaged)
+        Assert.True(provider.Eof())
+        Assert.Equal(5L, provider.GetNumberOfMatchingParticles())
+    End Sub
+
+    <Fact>
     Public Sub OldLayoutFileReadsBack()
         Dim cs = Preset()
         Dim df = NewDataFile(cs, 4)
