@@ -1,6 +1,5 @@
 Imports System.Threading
 Imports System.Threading.Tasks
-Imports System.Threading.Tasks.Schedulers
 Imports SolraVik.Data.SegmentedData
 Imports SolraVik.Data.Analysis
 Imports SolraVik.Data
@@ -16,7 +15,7 @@ Namespace Data
 Public Class QueuedDataExporter
     Private Shared _log As log4net.ILog = log4net.LogManager.GetLogger(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType)
     Private ReadOnly _meansExporter As CSV_Writer
-    Private ReadOnly _exportScheduler As QueuedTaskScheduler
+    Private ReadOnly _exportScheduler As TaskScheduler
     Private _numberOfFilesQueued As Integer
     Private _numberOfFilesCompleted As Integer
     Private _cancellation As CancellationTokenSource
@@ -28,7 +27,7 @@ Public Class QueuedDataExporter
         _log.DebugFormat("New(..., maxPar={0}", maxPar)
         _exportSettings = exportSettings
         _maxPar = If(maxPar = 0, Environment.ProcessorCount, maxPar)
-        _exportScheduler = New QueuedTaskScheduler(_maxPar, "QueueExporter", False, ThreadPriority.Lowest, ApartmentState.MTA, 0, Nothing, Nothing)
+        _exportScheduler = New ConcurrentExclusiveSchedulerPair(TaskScheduler.Default, _maxPar).ConcurrentScheduler
 
         _meansExporter = DataExporter.CreateMeanValuesPersetCsvExporter(_exportSettings)
         _cancellation = New CancellationTokenSource()
