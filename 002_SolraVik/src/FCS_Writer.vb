@@ -176,12 +176,13 @@ Public Class FCS_Writer
       Dim dataEndLen As Integer = dataStart.ToString().Length
       'First value
       Dim dataBegin As Integer = 58 + hdrB.Length + 22 + textEndLen + dataEndLen
-      dataBegin.ToString("D" + textEndLen.ToString())
+      ' Zero-padded to the lengths counted above, so the data starts right after TEXT.
+      Dim dataBeginStr As String = dataBegin.ToString("D" + textEndLen.ToString())
       'Last value
       Dim dataEnd As Integer = dataBegin + dataSize - 1
-      dataEnd.ToString("D" + dataEndLen.ToString())
+      Dim dataEndStr As String = dataEnd.ToString("D" + dataEndLen.ToString())
       Dim dataB() As Byte = System.Text.Encoding.UTF8.GetBytes(
-          String.Format(ci, "$BEGINDATA\{0}\$ENDDATA\{1}\", dataBegin, dataEnd)
+          String.Format(ci, "$BEGINDATA\{0}\$ENDDATA\{1}\", dataBeginStr, dataEndStr)
           )
       ' "FCS3.1" padded to 10 characters plus six right-aligned 8-character fields gives 58 bytes,
       ' which is why TEXT starts at 58; the zero analysis offsets mean none.

@@ -1,0 +1,203 @@
+Imports System.IO
+Imports System.Threading
+Imports SolraVik
+Imports SolraVik.CytoSettings
+Imports SolraVik.Data
+Imports SolraVik.Data.Analysis
+Imports SolraVik.Data.ParticleHandling
+Imports SolraVik.Data.ParticleHandling.Channel
+Imports SolraVik.MeasurementSettings
+Imports Xunit
+
+''' <summary>Export of data files of six generated particles (IDs 100..105, growing pulses, 102 imaged) per set.</summary>
+Public Class ExportTests
+    Implements IDisposable
+
+    Private ReadOnly _files As New DataFileTests()
+    Private ReadOnly _dir As String = Path.Combine(Path.GetTempPath(), "exp_" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly _out As String = Path.Combine(_dir, "out")
+    Private ReadOnly _cs As SolraVikSetting = Machines.getCytoSettings(Machines.Galdera_SerNr)
+
+    Public Sub New()
+        Directory.CreateDirectory(_out)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        _files.Dispose()
+        Directory.Delete(_dir, True)
+    End Sub
+
+    ''' <summary>A data file of six particles; segmented, else the old layout (images in df.Images).</summary>
+    Private Function MakeFile(name As String, Optional segmented As Boolean = True, Optional clusters As Cluster() = Nothing) As String
+        Dim df = _files.NewDataFile(_cs, 6)
+        df.Sets = clusters
+        df.MeasurementSettings.TabName = "tab"
+        Dim particles = _files.MakeParticles(df, 6)
+        Dim file = Path.Combine(_dir, name & ".cyz")
+        If segmented Then
+            _files.SaveSegmented(file, df, particles)
+        Else
+            df.MeasurementSettings.SegmentedDatafile = False
+            df.Data = DataWrapperFunctions.createMultiPlexedData(particles, _cs)
+            Serializing.Serializing.SaveToFile(file, df)
+        End If
+        Return file
+    End Function
+
+    ''' <summary>The default set and "big": channel 1 maximum above that of particle 102 (IDs 103..105).</summary>
+    Private Function MakeSets(dfw As DataFileWrapper) As SetsList
+        Dim axis As New SingleAxis(_cs.ChannelList(1), ChannelData.ParameterSelector.Maximum, _cs)
+        Dim big As New gateBasedSet("big", Color.Red, dfw)
+        big.addGate(New RangeGate(axis, MaxOf(dfw, 2) + 0.001, MaxOf(dfw, 5) + 1))
+        Return New SetsList From {New DefaultSet(dfw, Color.Gray, 0, True), big}
+    End Function
+
+    Private Shared Function MaxOf(dfw As DataFileWrapper, i As Integer) As Single
+        Return dfw.SplittedParticles(i).ChannelData(1)(ChannelData.ParameterSelector.Maximum)
+    End Function
+
+    ''' <summary>Listmode: particle ID, channel 1 total and maximum.</summary>
+    Private Function Settings(ParamArray sets As String()) As ExportSettings
+        Return New ExportSettings With {.OutputDirectory = _out, .SelectedSets = sets,
+            .SelectedListmodeChannels = {_cs.ChannelList(1).Description}, .SelectedListmodeParameters = {"Maximum", "Total"}}
+    End Function
+
+    Private Function OutFile(pattern As String) As String
+        Return Directory.GetFiles(_out, pattern).Single()
+    End Function
+
+    <Fact>
+    Public Sub ListmodeAndStatisticsPerSetToCsvFcsAndMat()
+        Dim src = MakeFile("lm")
+        Dim dfw As New DataFileWrapper(src, False)
+        Dim es = Settings(DefaultSet.DefaultName, "big")
+        es.ListmodeExport = True : es.ListMode_csv = True : es.ListMode_fcs = True : es.ListMode_mat = True
+        es.MeansPerSetPerFile = True : es.MeansPerSetPerFile_outputfile = "stats.csv"
+        es.SelectedStatisticsChannels = es.SelectedListmodeChannels : es.SelectedStatisticsParameters = {"Maximum"}
+        Using stats = DataExporter.CreateMeanValuesPersetCsvExporter(es)
+            Call New DataExporter(dfw, es).export(stats, CancellationToken.None, src, dfw, MakeSets(dfw))
+        End Using
+        Dim ch = _cs.ChannelList(1).ToString()
+        Dim p0 = dfw.SplittedParticles(0)
+
+        Dim csv = File.ReadAllLines(OutFile("lm_big_Listmode.csv"))
+        Assert.Equal($"Particle ID,{ch} Total,{ch} Maximum", csv(0))
+        Assert.Equal({"103", "104", "105"}, csv.Skip(1).Select(Function(l) l.Split(","c)(0)))
+        Assert.Equal(7, File.ReadAllLines(OutFile("lm_Default*_Listmode.csv")).Length)
+
+        Dim statRows = File.ReadAllLines(Path.Combine(_out, "stats.csv")).Select(Function(l) l.Split(","c)).ToArray()
+        Assert.Equal({"Filename", "Set", "Count", "Concentration", $"Mean {ch} Maximum"}, statRows(0))
+        Assert.Equal({"lm.cyz", "big", "3"}, statRows(2).Take(3))
+        Dim mean = (MaxOf(dfw, 3) + MaxOf(dfw, 4) + MaxOf(dfw, 5)) / 3
+        Assert.Equal(mean, Double.Parse(statRows(2)(4), Globalization.CultureInfo.InvariantCulture), mean * 0.001)
+
+        ' FCS: the header's offsets point at TEXT (starts with its delimiter) and DATA (all events)
+        Dim fcs As Byte() = Nothing, off As Integer() = Nothing
+        Dim kw = ReadFcs(OutFile("lm_big_Listmode.fcs"), fcs, off)
+        Assert.Equal("3", kw("$PAR"))
+        Assert.Equal("3", kw("$TOT"))
+        Assert.Equal("Particle ID", kw("$P1N"))
+        Assert.Equal($"{ch} Maximum", kw("$P3N"))
+        Assert.Equal(3 * 3 * 4, off(3) - off(2) + 1)
+        Dim p3 = dfw.SplittedParticles(3)
+        Dim first = Enumerable.Range(0, 3).Select(Function(i) BitConverter.ToSingle(fcs, off(2) + 4 * i)).ToArray()
+        Assert.Equal({103.0F, p3.ChannelData(1)(ChannelData.ParameterSelector.Total), p3.ChannelData(1)(ChannelData.ParameterSelector.Maximum)}, first)
+
+        ' MAT: level 5, the column headers and the particle matrix (6 rows, 3 columns, column major)
+        Dim mats = ReadMat(OutFile("lm_Default*_Listmode.mat"))
+        Assert.Equal({"ColumnHeaders", "ListmodeData"}, mats.Select(Function(m) m.Name))
+        Dim lm = mats(1)
+        Assert.Equal(7, lm.ClassId) ' mxSINGLE
+        Assert.Equal({6, 3}, lm.Dims)
+        Assert.Equal(100.0F, BitConverter.ToSingle(lm.Data, 0))
+        Assert.Equal(105.0F, BitConverter.ToSingle(lm.Data, 4 * 5))
+        Assert.Equal(p0.ChannelData(1)(ChannelData.ParameterSelector.Maximum), BitConverter.ToSingle(lm.Data, 4 * 12))
+    End Sub
+
+    ''' <summary>
+    ''' The keywords of an FCS file; checks that the header's offsets point at the TEXT segment (from its
+    ''' delimiter on) and at DATA (right after TEXT up to the file's end), as $BEGINDATA/$ENDDATA say.
+    ''' </summary>
+    Private Shared Function ReadFcs(path As String, ByRef fcs As Byte(), ByRef off As Integer()) As Dictionary(Of String, String)
+        fcs = File.ReadAllBytes(path)
+        Dim hdr = Text.Encoding.ASCII.GetString(fcs, 0, 58)
+        Assert.StartsWith("FCS3.1", hdr)
+        off = Enumerable.Range(0, 4).Select(Function(i) Integer.Parse(hdr.Substring(10 + 8 * i, 8).Trim())).ToArray()
+        Assert.Equal(58, off(0))
+        Assert.Equal(CByte(AscW("\"c)), fcs(off(0)))
+        Assert.Equal(CByte(AscW("\"c)), fcs(off(1)))
+        Dim words = Text.Encoding.ASCII.GetString(fcs, off(0) + 1, off(1) - off(0) - 1).Split("\"c)
+        Dim kw As New Dictionary(Of String, String)
+        For i = 0 To words.Length - 2 Step 2
+            kw(words(i)) = words(i + 1)
+        Next
+        Assert.Equal(off(1) + 1, off(2))
+        Assert.Equal(off(2), Integer.Parse(kw("$BEGINDATA")))
+        Assert.Equal(off(3), Integer.Parse(kw("$ENDDATA")))
+        Assert.Equal(fcs.Length - 1, off(3))
+        Return kw
+    End Function
+
+    <Fact>
+    Public Sub FcsOffsetsHoldForEveryTextLength()
+        Dim dfw As New DataFileWrapper(MakeFile("fcs"), False)
+        Dim fcsFile = Path.Combine(_out, "t.fcs")
+        For n = 0 To 1000 ' the remarks ($COM) make TEXT longer, so the offsets grow past 1000
+            dfw.MeasurementSettings.UserRemarks = New String("r"c, n + 1)
+            Dim w As New FCS_Writer("fcs.cyz", fcsFile, dfw)
+            w.AddColumn("a")
+            w.WriteHeaders()
+            w.AddValue(1.5F)
+            w.WriteValues()
+            w.Close()
+            Dim fcs As Byte() = Nothing, off As Integer() = Nothing
+            Assert.Equal(dfw.MeasurementSettings.UserRemarks, ReadFcs(fcsFile, fcs, off)("$COM"))
+            Assert.Equal(1.5F, BitConverter.ToSingle(fcs, off(2)))
+        Next
+    End Sub
+
+    Private Class MatArray
+        Public Name As String
+        Public ClassId As Integer
+        Public Dims As Integer()
+        Public Data As Byte()
+    End Class
+
+    ''' <summary>Top-level arrays of a MAT level 5 file (after the 128-byte header: tagged miMATRIX elements).</summary>
+    Private Shared Function ReadMat(path As String) As List(Of MatArray)
+        Dim res As New List(Of MatArray)
+        Using r As New BinaryReader(File.OpenRead(path))
+            Assert.StartsWith("MATLAB 5.0 MAT-file", Text.Encoding.ASCII.GetString(r.ReadBytes(116)))
+            r.ReadBytes(8)
+            Assert.Equal(&H100, r.ReadInt16())
+            Assert.Equal("IM", Text.Encoding.ASCII.GetString(r.ReadBytes(2)))
+            While r.BaseStream.Position < r.BaseStream.Length
+                Dim el = ReadElement(r)
+                Assert.Equal(14, el.Item1) ' miMATRIX
+                Using m As New BinaryReader(New MemoryStream(el.Item2))
+                    Dim flags = ReadElement(m).Item2
+                    Dim dims = ReadElement(m).Item2
+                    Dim a As New MatArray With {.ClassId = flags(0),
+                        .Dims = Enumerable.Range(0, dims.Length \ 4).Select(Function(i) BitConverter.ToInt32(dims, 4 * i)).ToArray(),
+                        .Name = Text.Encoding.ASCII.GetString(ReadElement(m).Item2)}
+                    If a.ClassId <> 1 Then a.Data = ReadElement(m).Item2 ' a cell holds arrays, not data
+                    res.Add(a)
+                End Using
+            End While
+        End Using
+        Return res
+    End Function
+
+    ''' <summary>One data element (type, bytes), normal or small (type and size in one word), with its padding.</summary>
+    Private Shared Function ReadElement(r As BinaryReader) As Tuple(Of Integer, Byte())
+        Dim type = r.ReadInt32()
+        If (type >> 16) <> 0 Then
+            Dim small = r.ReadBytes(4)
+            Return Tuple.Create(type And &HFFFF, small.Take(type >> 16).ToArray())
+        End If
+        Dim n = r.ReadInt32()
+        Dim data = r.ReadBytes(n)
+        r.ReadBytes((8 - n Mod 8) Mod 8)
+        Return Tuple.Create(type, data)
+    End Function
+End Class
