@@ -114,6 +114,52 @@ Public Class ExportTests
         Assert.Equal(p0.ChannelData(1)(ChannelData.ParameterSelector.Maximum), BitConverter.ToSingle(lm.Data, 4 * 12))
     End Sub
 
+    <Theory>
+    <InlineData(ExportSettings.ChannelExportMode.smoothed)>
+    <InlineData(ExportSettings.ChannelExportMode.rawBytes)>
+    Public Sub PulseShapesOfASetToCsvAndMat(mode As ExportSettings.ChannelExportMode)
+        Dim src = MakeFile("ps")
+        Dim dfw As New DataFileWrapper(src, False)
+        Dim es = Settings("big")
+        es.RawPulseShapes_csv = True : es.RawPulseShapes_mat = True : es.Smoothing = mode
+        Call New DataExporter(dfw, es).export(Nothing, CancellationToken.None, src, dfw, MakeSets(dfw))
+
+        ' Per particle one row per sample (ID, then every channel), then two rows of zeros
+        Dim parts = dfw.SplittedParticles.Skip(3).ToArray()
+        Dim nCh = parts(0).ChannelData.Length
+        Dim rows = File.ReadAllLines(OutFile("ps_big_Pulses*.csv")).Skip(1).Select(Function(l) l.Split(","c)).ToArray()
+        Assert.Equal(parts.Sum(Function(p) p.ChannelData(0).Data.Length + 2), rows.Length)
+        Assert.All(rows, Sub(r) Assert.Equal(nCh + 1, r.Length))
+        Dim sample = If(mode = ExportSettings.ChannelExportMode.rawBytes,
+                        CSng(CType(parts(0).ChannelData(1), ChannelData_Hardware).Data_Raw(0)), parts(0).ChannelData(1).Data(0))
+        Assert.Equal({"103", sample.ToString("G4", Globalization.CultureInfo.InvariantCulture)}, rows(0).Take(2))
+        Dim mat = ReadMat(OutFile("ps_big_Pulses*.mat"))(1)
+        Assert.Equal({rows.Length, nCh + 1}, mat.Dims)
+        Assert.Equal(sample, BitConverter.ToSingle(mat.Data, 4 * rows.Length))
+    End Sub
+
+    <Theory>
+    <InlineData(True, False)>
+    <InlineData(False, False)>
+    <InlineData(True, True)>
+    <InlineData(False, True)>
+    Public Sub ReducedCyzOfASetOpensWithOnlyItsParticles(segmented As Boolean, withClusters As Boolean)
+        Dim src = MakeFile("red", segmented, If(withClusters, {New Cluster(1, {0, 4, 5}, 0)}, Nothing))
+        Dim dfw As New DataFileWrapper(src, False)
+        Dim es = Settings("big")
+        es.CYZFile = True
+        Call New DataExporter(dfw, es).export(Nothing, CancellationToken.None, src, dfw, MakeSets(dfw))
+
+        Dim reduced As New DataFileWrapper(OutFile("red_big.cyz"), False)
+        Assert.Equal({103, 104, 105}, reduced.SplittedParticles.Select(Function(p) p.ID))
+        Assert.Equal(dfw.SplittedParticles(4).getMultiPlexedByteData(), reduced.SplittedParticles(1).getMultiPlexedByteData())
+        Assert.True(reduced.rawDataFile.ReductionInfo.WasReduced)
+        Assert.Equal(6, reduced.rawDataFile.ReductionInfo.OriginalNumber)
+        Assert.Equal(3, reduced.MeasurementInfo.NumberofSavedParticles)
+        ' The source's clusters index its own particles: they are not carried into the subset
+        Assert.True(reduced.rawDataFile.Sets Is Nothing OrElse reduced.rawDataFile.Sets.Length = 0)
+    End Sub
+
     ''' <summary>
     ''' The keywords of an FCS file; checks that the header's offsets point at the TEXT segment (from its
     ''' delimiter on) and at DATA (right after TEXT up to the file's end), as $BEGINDATA/$ENDDATA say.

@@ -761,9 +761,9 @@ Public Class WriteSegmentedCyzFile
 
         ' === Cluster info ====================================================================================================================
         If df.sets IsNot Nothing AndAlso df.sets.Length > 0 Then
-            ' This is thrown after the segments are flushed but before WriteDataFileInfo and
-            ' FinalizeDataFile, so the output file isn't finalized.
-            Throw New NotSupportedException("Cluster information is not supported when exporting subsets.")
+            ' Cluster information is not supported when exporting subsets: the clusters index the
+            ' original's particles, so the reduced file gets none.
+            df.Sets = Nothing
         End If
     End Sub
 

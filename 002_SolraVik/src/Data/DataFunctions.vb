@@ -170,6 +170,7 @@ Namespace Data
             ri.TextComment = comment
             ri.WasReduced = True
             df.MeasurementSettings.SegmentedDatafile = False
+            df.Sets = Nothing ' clusters index the original's particles (as WriteSegmentedCyzFile)
             df.Data = createMultiPlexedData(particles, dfw.CytoSettings)
             df.Images = particles.OfType(Of ImagedParticle)().Select(Function(p) New DSP.IIFImage With {.ID = p.ID, .ImageStreamData = p.ImageHandling.ImageStream, .time = p(df.MeasurementInfo.MeasurementStart)}).ToArray()
             df.MeasurementInfo.NumberofSavedParticles = particles.Count
