@@ -95,7 +95,7 @@ Public Class ctrlFolderSelector
             ' mixed in.
             _recDirList = New List(Of IO.DirectoryInfo)
             generateRecSubDirs(New IO.DirectoryInfo(e.Path))
-            For Each dir In _recDirList
+            For Each dir As IO.DirectoryInfo In _recDirList
                 If Not _myPathList.Contains(dir.FullName) Then
                     _myPathList.Add(dir.FullName)
                 End If
