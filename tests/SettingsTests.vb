@@ -43,8 +43,27 @@ Public Class SettingsTests
 
     <Fact>
     Public Sub DualFocusChannelIsSplitInHalves()
-        Dim names = Machines.Melravan_Ralsaren().ChannelList.Select(Function(w) w.Description).ToList()
-        Assert.Equal(2, names.Where(Function(n) n.EndsWith(" left") OrElse n.EndsWith(" right")).Count())
+        Dim halves = Machines.Melravan_Ralsaren().ChannelList.Where(Function(w) w.Description.StartsWith("FL Red ")).ToList()
+        Assert.Equal({"FL Red left", "FL Red right"}, halves.Select(Function(w) w.Description))
+        Assert.Equal(VirtualChannelInfo.VirtualChannelType.DualFocusLeft, halves(0).VirtualChannelType)
+    End Sub
+
+    <Fact>
+    Public Sub HighAndLowSensitivityPairPointsAtItsHardwareChannels()
+        ' Eijsden: "SWS HS" is channel 3, "SWS LS" channel 9.
+        Dim list = Machines.Eijsden().ChannelList
+        Dim summed = list.Single(Function(w) w.Description = "SWS-HS by blue laser")
+        Dim filtered = list.Single(Function(w) w.Description = "SWS-LS by blue laser")
+        Assert.Equal(3, summed.ChannelInfo.HF_HardwareChannelIndex)
+        Assert.Equal(9, summed.ChannelInfo.LF_HardwareChannelIndex)
+        Assert.Equal(9, filtered.HW_channel_id)
+    End Sub
+
+    <Fact>
+    Public Sub ChannelTypeNumbersOfTheDefaultDotPlots()
+        Dim s = Machines.Galdera()
+        Assert.Equal({"FWS", "SWS", "FL Red", "FL Orange", "FL Yellow"},
+                     {1, 4, 5, 6, 7}.Select(Function(t) s.getChannellistItemByType(CType(t, ChannelTypesEnum)).Description))
     End Sub
 
     <Fact>

@@ -1,4 +1,4 @@
-﻿Namespace CytoSettings
+Namespace CytoSettings
 
 Partial Public Module Machines
     ''' <summary>

@@ -1,4 +1,4 @@
-﻿Imports Common.Utilities
+Imports Common.Utilities
 
 Namespace CytoSettings
 
@@ -197,6 +197,14 @@ Namespace CytoSettings
 
             End If
             Return s
+        End Function
+
+        ''' <summary>
+        ''' The instrument Plot3d's test window starts with before a file is opened. No preset of this
+        ''' name is in the tree, so it gets what getCytoSettings gives an unknown instrument.
+        ''' </summary>
+        Public Function Jacobsen() As SolraVikSetting
+            Return Defaults(ElectronicType.Garrinor)
         End Function
 
     End Module

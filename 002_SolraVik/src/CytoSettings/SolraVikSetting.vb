@@ -138,7 +138,8 @@ Namespace CytoSettings
             Dim list As New List(Of ChannelWrapper)
             If channels Is Nothing Then Return list
             For i As Integer = 0 To channels.Length - 1
-                channels(i).HardwareIndex = i
+                channels(i).HFIndex = i
+                channels(i).LFIndex = i
             Next
             Dim userMode As Boolean = _visualisationMode <> ChannelAccessMode.Optical_debugging
             Dim fwsL As Integer = Array.FindIndex(channels, Function(c) c.Channel_Type = ChannelTypesEnum.FWSL)
@@ -161,6 +162,10 @@ Namespace CytoSettings
                     If lf Is Nothing Then
                         list.Add(New ChannelWrapper(i, list.Count, c, LineTypeEnum.StraightLine))
                     Else
+                        c.LFIndex = Array.IndexOf(channels, lf)
+                        lf.HFIndex = i
+                        c.SolraVikOpticalUnitProperty = PMTOptionsEnum.AdjustablePMTs_seperateHighLowPMTS
+                        lf.SolraVikOpticalUnitProperty = PMTOptionsEnum.AdjustablePMTs_seperateHighLowPMTS
                         list.Add(New ChannelWrapper(New VirtualHFSummedChannelInfo(baseName, c.color, c, lf), list.Count, LineTypeEnum.StraightLine))
                         list.Add(New ChannelWrapper(New VirtualLFFilteredChannelInfo(baseName, c.color, c, lf), list.Count, LineTypeEnum.stripe))
                     End If

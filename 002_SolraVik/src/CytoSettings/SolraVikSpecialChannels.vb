@@ -176,7 +176,8 @@ Namespace CytoSettings
         Private _HWChannelIndex As Integer
 
         Sub New(ByRef baseChannelName As String, ByVal color As Drawing.Color, ByVal leftOrRight As VirtualChannelType, ByVal HWChannelIndex As Integer)
-            MyBase.New(If(leftOrRight <> VirtualChannelInfo.VirtualChannelType.DualFocusLeft, baseChannelName & " left", baseChannelName & " right"), color, vtype:=leftOrRight)
+            ' Mended: the left half was named " right" and the right half " left".
+            MyBase.New(If(leftOrRight = VirtualChannelInfo.VirtualChannelType.DualFocusLeft, baseChannelName & " left", baseChannelName & " right"), color, vtype:=leftOrRight)
             'Check virtual channel type
             If Not leftOrRight = VirtualChannelInfo.VirtualChannelType.DualFocusLeft And
                               Not leftOrRight = VirtualChannelInfo.VirtualChannelType.DualFocusRight Then

@@ -2,16 +2,19 @@ Namespace CytoSettings
 
     ''' <summary>
     ''' The kind of signal a channel carries, read from its name (see channel.NameToChannelType).
+    ''' The numbers count: the application's default dot plots name FWS, SWS, FL Red, FL Orange and
+    ''' FL Yellow as 1, 4, 5, 6 and 7.
     ''' </summary>
     Public Enum ChannelTypesEnum
-        FWS
-        FWSL
-        FWSR
-        SWS
+        Other = 0
+        FWS = 1
+        FWSL = 2
+        FWSR = 3
+        SWS = 4
+        FLRed = 5
+        FLOrange = 6
+        FLYellow = 7
         FL
-        FLRed
-        FLOrange
-        FLYellow
         SideScat
         Polarized
         Left
@@ -20,7 +23,6 @@ Namespace CytoSettings
         Event_Length
         TotalFluorescence
         Curvature
-        Other
     End Enum
 
     ''' <summary>
@@ -71,8 +73,11 @@ Namespace CytoSettings
         Public SyncPulseValue As Short
         Public Calibration As New Calibration.ChannelCalibration(1, 1)
 
-        ''' <summary>Position in the settings' channels array; set when the channel list is built.</summary>
-        Friend HardwareIndex As Integer = -1
+        ''' <summary>
+        ''' Positions in the settings' channels array, set when the channel list is built: of the high
+        ''' and of the low sensitivity channel of this channel's HS/LS pair, else both its own.
+        ''' </summary>
+        Friend HFIndex As Integer = -1, LFIndex As Integer = -1
 
         Public Sub New(name As String, color As Color)
             Me.name = name
@@ -135,13 +140,13 @@ Namespace CytoSettings
 
         Public Overridable ReadOnly Property HF_HardwareChannelIndex As Integer
             Get
-                Return HardwareIndex
+                Return HFIndex
             End Get
         End Property
 
         Public Overridable ReadOnly Property LF_HardwareChannelIndex As Integer
             Get
-                Return HardwareIndex
+                Return LFIndex
             End Get
         End Property
 
