@@ -67,6 +67,16 @@ Public Class SettingsTests
     End Sub
 
     <Fact>
+    Public Sub MillivoltTableInvertsTheByteCoding()
+        ' Reference 2.5 V over 65536 steps; 1000 is coded as 159 (log) and as 250 (linear, shift 2).
+        Dim s = Machines.Defaults(Machines.ElectronicType.Garrinor)
+        Dim logged = s.mV_lookupNew(SolraVik.MeasurementSettings.LogConversion.OriginalLog)
+        Assert.Equal(992 * 2500.0 / 65536, logged(SolraVik.Data.Generator.OriginalLogConversion(1000)), 3)
+        Dim linear = s.mV_lookupNew(SolraVik.MeasurementSettings.LogConversion.Linear8Bit_shifted_2)
+        Assert.Equal(1000 * 2500.0 / 65536, linear(SolraVik.Data.Generator.Convert8BitLinear_Shift(1000, 2)), 3)
+    End Sub
+
+    <Fact>
     Public Sub SettingsSaveAndLoadBack()
         Dim path = IO.Path.GetTempFileName()
         Try

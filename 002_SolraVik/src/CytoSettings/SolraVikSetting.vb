@@ -191,25 +191,34 @@ Namespace CytoSettings
 #End Region
 
         ''' <summary>
-        ''' The millivolts of each raw ADC byte value (0…255) for a data conversion. The logarithmic
-        ''' conversions span four decades below the reference voltage (64 steps a decade); the linear
-        ''' ones divide the reference voltage in 256 steps, shifted down by 8 bits for the low range and
-        ''' by one bit less for each step up to the high range.
+        ''' The millivolts of each raw ADC byte value (0…255) for a data conversion: the lowest 16-bit
+        ''' sample the instrument codes as that byte (the codings Data.Generator writes), the 16-bit
+        ''' range spanning the reference voltage. A byte no sample is coded as keeps the value below it.
         ''' </summary>
         Public Function mV_lookupNew(c As MeasurementSettings.LogConversion) As Single()
             If _mVTables Is Nothing Then _mVTables = New Dictionary(Of MeasurementSettings.LogConversion, Single())
             Dim table As Single() = Nothing
             If _mVTables.TryGetValue(c, table) Then Return table
-            Dim vrefmV As Double = If(Vref_V > 0, Vref_V, 2.5) * 1000
+            Dim mVPerStep As Double = If(Vref_V > 0, Vref_V, 2.5) * 1000 / 65536
+            Dim lowest(255) As Integer
+            For b As Integer = 0 To 255
+                lowest(b) = -1
+            Next
+            For v As Integer = 65535 To 0 Step -1
+                Dim u As UShort = CUShort(v)
+                Select Case c
+                    Case MeasurementSettings.LogConversion.OriginalLog
+                        lowest(Data.Generator.OriginalLogConversion(u)) = v
+                    Case MeasurementSettings.LogConversion.Decade16_3bLog
+                        lowest(Data.Generator.Decade163bLogConversion(u)) = v
+                    Case Else
+                        lowest(Data.Generator.Convert8BitLinear_Shift(u, c - MeasurementSettings.LogConversion.Linear8Bit_low)) = v
+                End Select
+            Next
             ReDim table(255)
             For b As Integer = 0 To 255
-                Select Case c
-                    Case MeasurementSettings.LogConversion.OriginalLog, MeasurementSettings.LogConversion.Decade16_3bLog
-                        table(b) = CSng(vrefmV * Math.Pow(10, (b - 255) / 64.0))
-                    Case Else
-                        Dim shift As Integer = c - MeasurementSettings.LogConversion.Linear8Bit_low
-                        table(b) = CSng(b * vrefmV / 256 / Math.Pow(2, 8 - shift))
-                End Select
+                If lowest(b) < 0 AndAlso b > 0 Then lowest(b) = lowest(b - 1)
+                table(b) = CSng(Math.Max(lowest(b), 0) * mVPerStep)
             Next
             _mVTables(c) = table
             Return table
