@@ -1,4 +1,4 @@
-﻿Imports Common.Utilities
+Imports Common.Utilities
 
 Namespace CytoSettings
 
