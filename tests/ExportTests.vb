@@ -160,6 +160,77 @@ Public Class ExportTests
         Assert.True(reduced.rawDataFile.Sets Is Nothing OrElse reduced.rawDataFile.Sets.Length = 0)
     End Sub
 
+    <Fact>
+    Public Sub BatchExportOfSeveralFilesReportsTheFailingOne()
+        Dim files = {MakeFile("b1"), MakeFile("b2"), Path.Combine(_dir, "missing.cyz")}.ToList()
+        Dim es = Settings("big")
+        es.ListmodeExport = True : es.ListMode_csv = True
+        es.MeansPerSetPerFile = True : es.MeansPerSetPerFile_outputfile = "stats.csv"
+        Dim exporter As New MultipleCyzFileExporter(es, 2)
+        Dim report = exporter.export(CancellationToken.None, files, MakeSets(New DataFileWrapper(files(0), False)))
+
+        Assert.Equal({files(2)}, report.errorFiles)
+        Assert.IsType(Of FileNotFoundException)(report.errors.Single())
+        Assert.Equal(1.0, exporter.Progress)
+        For Each f In {"b1", "b2"}
+            Assert.Equal(4, File.ReadAllLines(OutFile(f & "_big_Listmode.csv")).Length)
+        Next
+        Dim stats = File.ReadAllLines(Path.Combine(_out, "stats.csv")).Skip(1).Select(Function(l) l.Split(","c)(0) & " " & l.Split(","c)(2))
+        Assert.Equal({"b1.cyz 3", "b2.cyz 3"}, stats.OrderBy(Function(x) x))
+    End Sub
+
+    <Fact>
+    Public Sub QueuedExportFinishesAQueueAndCancels()
+        Dim es = Settings("big")
+        es.ListmodeExport = True : es.ListMode_csv = True
+        Dim dfws = {New DataFileWrapper(MakeFile("q1"), False), New DataFileWrapper(MakeFile("q2"), False)}
+        Dim sets = MakeSets(dfws(0))
+        Dim done As New Concurrent.BlockingCollection(Of String)
+        Dim queue As New QueuedDataExporter(es, 1)
+        AddHandler queue.FileCompleted, Sub(f, err) done.Add(Path.GetFileName(f) & ":" & err)
+        For Each d In dfws
+            queue.Export(d, sets)
+        Next
+        Dim msg As String = Nothing
+        For Each expected In {"q1.cyz:", "q2.cyz:"}
+            Assert.True(done.TryTake(msg, 30000))
+            Assert.Equal(expected, msg)
+        Next
+        Assert.Equal(2, queue.NumberOfFilesCompleted)
+        queue.FinishExport()
+        Assert.Equal(4, File.ReadAllLines(OutFile("q2_big_Listmode.csv")).Length)
+
+        ' Cancelled: reported so; the export stops after the first particle (not in the set): header only
+        Dim cancelled As New QueuedDataExporter(es, 1)
+        AddHandler cancelled.FileCompleted, Sub(f, err) done.Add(Path.GetFileName(f) & ":" & err)
+        cancelled.Cancel()
+        File.Delete(OutFile("q1_big_Listmode.csv"))
+        cancelled.Export(dfws(0), sets)
+        Assert.True(done.TryTake(msg, 30000))
+        Assert.Equal("q1.cyz:Cancelled", msg)
+        Assert.Single(File.ReadAllLines(OutFile("q1_big_Listmode.csv")))
+    End Sub
+
+    <Fact>
+    Public Sub OverviewImageOfTheImagedParticles()
+        Dim src = MakeFile("ov")
+        Dim dfw As New DataFileWrapper(src, False)
+        Dim es = Settings(DefaultSet.DefaultName)
+        es.OverViewImageGenerate = True
+        Dim ip = dfw.SplittedParticlesWithImages.Single()
+        Dim cropped = ip.ProcessedImage
+        Assert.Equal(CytoImage.CropResultEnum.CropOK, ip.ImageHandling.CropResult) ' so it goes into the overview
+        Try
+            Call New DataExporter(dfw, es).export(Nothing, CancellationToken.None, src, dfw, MakeSets(dfw))
+        Catch ex As FileNotFoundException When Type.GetType("Mono.Runtime") IsNot Nothing AndAlso ex.Message.Contains("PresentationCore")
+            Return ' Mono has no WPF imaging, which UImage.SaveToDisk writes the composed image with
+        End Try
+        Using img As New Bitmap(OutFile("ov_Default*_Overview.png"))
+            Assert.Equal(cropped.Size, img.Size)
+            Assert.Equal(Color.White.ToArgb(), img.GetPixel(img.Width \ 2, img.Height \ 2).ToArgb())
+        End Using
+    End Sub
+
     ''' <summary>
     ''' The keywords of an FCS file; checks that the header's offsets point at the TEXT segment (from its
     ''' delimiter on) and at DATA (right after TEXT up to the file's end), as $BEGINDATA/$ENDDATA say.
