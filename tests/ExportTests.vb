@@ -231,6 +231,22 @@ Public Class ExportTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub MatlabBridgeGivesParametersAndSavesClusters()
+        Dim src = MakeFile("ml", segmented:=False)
+        Dim ml As New Interfaces.MatlabInterface(src)
+        Dim dfw As New DataFileWrapper(src, False)
+        Dim m = ml.GetAllParametersForChannel(1)
+        Assert.Equal({6, ChannelData.ParameterNames.Length}, {m.GetLength(0), m.GetLength(1)})
+        Assert.Equal(MaxOf(dfw, 4), m(4, ChannelData.ParameterSelector.Maximum))
+
+        Dim out = Path.Combine(_out, "ml_clusters.cyz")
+        ml.saveClustersInDataFile2(New List(Of Integer) From {1, 1, 2, 2, 2, 1}, out)
+        Dim back As New DataFileWrapper(out, False)
+        Assert.Equal(6, back.SplittedParticles.Length)
+        Assert.Equal({New Integer() {0, 1, 5}, New Integer() {2, 3, 4}}, back.rawDataFile.Sets.Select(Function(c) c.ParticleIndices))
+    End Sub
+
     ''' <summary>
     ''' The keywords of an FCS file; checks that the header's offsets point at the TEXT segment (from its
     ''' delimiter on) and at DATA (right after TEXT up to the file's end), as $BEGINDATA/$ENDDATA say.
