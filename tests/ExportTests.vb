@@ -31,7 +31,6 @@ Public Class ExportTests
     Private Function MakeFile(name As String, Optional segmented As Boolean = True, Optional clusters As Cluster() = Nothing) As String
         Dim df = _files.NewDataFile(_cs, 6)
         df.Sets = clusters
-        df.MeasurementSettings.TabName = "tab"
         Dim particles = _files.MakeParticles(df, 6)
         Dim file = Path.Combine(_dir, name & ".cyz")
         If segmented Then
@@ -259,7 +258,8 @@ Public Class ExportTests
         Assert.Equal(58, off(0))
         Assert.Equal(CByte(AscW("\"c)), fcs(off(0)))
         Assert.Equal(CByte(AscW("\"c)), fcs(off(1)))
-        Dim words = Text.Encoding.ASCII.GetString(fcs, off(0) + 1, off(1) - off(0) - 1).Split("\"c)
+        ' A doubled delimiter stands for the delimiter inside a keyword or value (FCS 3.1)
+        Dim words = Text.Encoding.ASCII.GetString(fcs, off(0) + 1, off(1) - off(0) - 1).Replace("\\", vbNullChar).Split("\"c).Select(Function(w) w.Replace(vbNullChar, "\")).ToArray()
         Dim kw As New Dictionary(Of String, String)
         For i = 0 To words.Length - 2 Step 2
             kw(words(i)) = words(i + 1)

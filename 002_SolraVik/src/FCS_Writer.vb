@@ -128,8 +128,9 @@ Public Class FCS_Writer
       hdr.AppendFormat(ci, "$DATE\{0:dd-MMM-yyyy}\", datafile.MeasurementInfo.MeasurementStart)
       hdr.AppendFormat(ci, "$BTIM\{0:HH:mm:ss}\", datafile.MeasurementInfo.MeasurementStart)
       hdr.AppendFormat(ci, "$TR\{0},{1}\", datafile.MeasurementSettings.TriggerChannel, CInt(datafile.MeasurementSettings.TriggerLevel1e))
-      hdr.AppendFormat(ci, "$COM\{0}\", datafile.MeasurementSettings.UserRemarks)
-      hdr.AppendFormat(ci, "$PROJ\{0}\", datafile.MeasurementSettings.TabName)
+      ' An empty value would read as an escaped delimiter, so empty optional keywords are left out.
+      If Not String.IsNullOrEmpty(datafile.MeasurementSettings.UserRemarks) Then hdr.AppendFormat(ci, "$COM\{0}\", datafile.MeasurementSettings.UserRemarks)
+      If Not String.IsNullOrEmpty(datafile.MeasurementSettings.TabName) Then hdr.AppendFormat(ci, "$PROJ\{0}\", datafile.MeasurementSettings.TabName)
       If timeIndex <> -1 Then
         headerList(timeIndex) = "TIME"
         hdr.AppendFormat(ci, "$TIMESTEP\{0}\", "1.0")
