@@ -231,6 +231,16 @@ Public Class ExportTests
     End Sub
 
     <Fact>
+    Public Sub UnknownSelectedSetStopsTheExport()
+        Dim src = MakeFile("un")
+        Dim dfw As New DataFileWrapper(src, False)
+        Dim es = Settings("big", "nope")
+        es.ListmodeExport = True : es.ListMode_csv = True
+        Dim ex = Assert.Throws(Of Exception)(Sub() Call New DataExporter(dfw, es).export(Nothing, CancellationToken.None, src, dfw, MakeSets(dfw)))
+        Assert.Equal("No definition found for set 'nope'", ex.Message)
+    End Sub
+
+    <Fact>
     Public Sub MatlabBridgeGivesParametersAndSavesClusters()
         Dim src = MakeFile("ml", segmented:=False)
         Dim ml As New Interfaces.MatlabInterface(src)
