@@ -13,6 +13,8 @@ Partial Public Module Machines
         None
         Ruud
         V10
+        Garrinor
+        Hans
     End Enum
 
     ''' <summary>
