@@ -164,7 +164,7 @@ Namespace Data
         End Property
 
         ''' <summary>Sample volume that passed during acquisition, in µL.</summary>
-        <DisplayName("Analyzed volume (µL)"), Category("Measurement"), DataBase.Attributes.Format("0.00")>
+        <DisplayName("Analysed volume"), Category("Measurement"), DataBase.Attributes.Format("0.00")>
         Public ReadOnly Property analyzedVolume As Double
             Get
                 Return MeasurementSettings.SamplePompSpeed * MeasurementInfo.ActualMeasureTime

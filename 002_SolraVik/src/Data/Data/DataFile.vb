@@ -44,7 +44,7 @@ Namespace Data.Data
         End Property
 
         ''' <summary>Duration of the acquisition in seconds.</summary>
-        <DisplayName("Duration (s)"), Category("Measurement"), DataBase.Attributes.Format("0.0")>
+        <DisplayName("Duration"), Category("Measurement"), DataBase.Attributes.Format("0.0")>
         Public Property ActualMeasureTime As Double
             Get
                 Return _actualMeasureTime
