@@ -133,7 +133,7 @@ Namespace Data.DataBase
             _log.DebugFormat("UpdateSourceFolders(sourceFolders.Count={0})", sourceFolders.Count)
             
             'Add drones datacloud directory to source folders if not contained and if in LiveStream or AutoStream mode
-            If _client.Remotesettings.Mode <> SolraVik.Remote.Mode.OfflineMode AndAlso sourceFolders.findIndex(Function(nm) nm.Equals(Dirs.stdDataCloudDirPath, StringComparison.OrdinalIgnoreCase)) < 0 Then
+            If _client.Remotesettings.Mode <> SolraVik.Remote.Mode.OfflineMode AndAlso _client.Remotesettings.Mode <> SolraVik.Remote.Mode.NoRemote AndAlso sourceFolders.findIndex(Function(nm) nm.Equals(Dirs.stdDataCloudDirPath, StringComparison.OrdinalIgnoreCase)) < 0 Then
                 If Not Directory.Exists(Dirs.stdDataCloudDirPath) Then
                     Directory.CreateDirectory(Dirs.stdDataCloudDirPath)
                 End If
@@ -210,7 +210,7 @@ Namespace Data.DataBase
 
             ' The remote list is requested after the local folders are queued, and the reply comes
             ' back through the ls event.
-            If _client.Remotesettings.Mode <> SolraVik.Remote.Mode.OfflineMode Then
+            If _client.Remotesettings.Mode <> SolraVik.Remote.Mode.OfflineMode AndAlso _client.Remotesettings.Mode <> SolraVik.Remote.Mode.NoRemote Then
                 _client.RequestFileList()
             End If
         End Sub
@@ -219,7 +219,7 @@ Namespace Data.DataBase
         ''' This function is used for handling newly created subfolders.
         ''' </summary>
         ''' <param name="path"></param>
-        Public Sub newSubFolderCreated(path As String)
+        Public Sub newSubFolderCreated(path As String) Implements IDirManagerCallBack.newSubFolderCreated
             RaiseEvent SourceFoldersChanged()            
         End Sub
 
@@ -233,7 +233,7 @@ Namespace Data.DataBase
 
 
         Public Sub updateRemote()
-            If RemoteClient.Remotesettings.Mode <> SolraVik.Remote.Mode.OfflineMode then
+            If RemoteClient.Remotesettings.Mode <> SolraVik.Remote.Mode.OfflineMode AndAlso RemoteClient.Remotesettings.Mode <> SolraVik.Remote.Mode.NoRemote then
                 _client.RequestFileList()
             End If
             
@@ -331,7 +331,7 @@ Namespace Data.DataBase
         Private _cmdAvailable As AutoResetEvent = New AutoResetEvent(false)
 
 
-        Public Sub EntriesAdded(rows As List(Of DataRow)) Implements IDirManagerCallBack.NewEntriesAdded
+        Public Sub EntriesAdded(rows As List(Of DataRow)) Implements IDirManagerCallBack.NewEntriesAdded, IDirManagerCallBack.EntriesAdded
             RaiseEvent NewEntriesAdded(rows)
         End Sub
 
@@ -477,7 +477,7 @@ Namespace Data.DataBase
         End Sub
 
         
-        Public Function NextFileIdId() As Integer
+        Public Function NextFileIdId() As Integer Implements IDirManagerCallBack.NextFileIdId
             ' Thread-safe, and the first id returned is 1.
             Return Interlocked.Increment(_fileIdCtr)
         End Function
