@@ -23,7 +23,7 @@ Public Class DataFileTests
         Directory.Delete(_dir, True)
     End Sub
 
-    Private Function Preset() As SolraVikSetting
+    Friend Function Preset() As SolraVikSetting
         Return Machines.getCytoSettings(Machines.Galdera_SerNr)
     End Function
 
