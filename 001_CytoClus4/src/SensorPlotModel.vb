@@ -61,6 +61,17 @@ Public Class SensorPlotModel
         Series.Add(newSeries)
     End Sub
 
+    ''' <summary>
+    ''' The same with an OxyPlot colour, for models that need nothing from WPF.
+    ''' </summary>
+    Protected Sub AddSensorGraph(dataStart As Date, name As String, lineColor As OxyColor, dataPoints As Data.DataPointList, Optional axisKey As String = Nothing)
+        Dim newSeries As New LineSeries With {.Title = name, .Color = lineColor, .YAxisKey = axisKey}
+        For Each point As Data.DataPointList.datapoint In dataPoints.DataList
+            newSeries.Points.Add(New DataPoint((point.time - dataStart).TotalSeconds, point.data))
+        Next
+        Series.Add(newSeries)
+    End Sub
+
     Protected Sub AddSensorGraphNegated(dataStart As Date, name As String, lineColor As Windows.Media.Color, dataPoints As Data.DataPointList)
         Dim newSeries As New LineSeries
 

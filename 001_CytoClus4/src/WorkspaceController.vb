@@ -17,7 +17,7 @@ Imports SolraVik
 Imports SolraVik.Data.Analysis
 Imports SolraVik.Serializing
 
-<Serializable> Public Class WorkspaceController
+<Serializable> Partial Public Class WorkspaceController
     Implements INotifyPropertyChanged
 
     Public Property ConcentrationMode As ConcentrationModeEnum = ConcentrationModeEnum.LowConcentration

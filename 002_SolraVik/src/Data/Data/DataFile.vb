@@ -103,6 +103,8 @@ Namespace Data.Data
         Public SystemTemp, SheathTemp, LaserTemp, PMTTemp, BuoyTemp, internalTemperature As DataPointList
         Public intPressure_absolute, intPressure_differential As DataPointList
         Public PICintPressure_absolute, PICintPressure_differential As DataPointList
+        ''' <summary>Supply voltage (V) and battery recharge current (mA), as SensorHealthLimits names them.</summary>
+        Public ExtSupplyPowerVoltage, IntRecharge As DataPointList
     End Class
 
     ''' <summary>A named series of time-stamped sensor values.</summary>
@@ -125,6 +127,12 @@ Namespace Data.Data
         Public Sub New(name As String)
             Me.Name = name
         End Sub
+
+        Public ReadOnly Property Length As Integer
+            Get
+                Return DataList.Count
+            End Get
+        End Property
 
         Public Function getMean() As Double
             If DataList.Count = 0 Then Return 0
