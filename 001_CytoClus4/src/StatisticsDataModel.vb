@@ -56,7 +56,7 @@ Public Class StatisticsDataModel
             _wf = wf
             _wf.SetStatisticsDataModel(Me)
 
-            Dim chw = _wf.Datafile.CytoSettings.getChannellistItemByType(CytoSettings.ChannelTypesEnum.TotalFluorescence)
+            Dim chw = _wf.Datafile.CytoSettings.getChannellistItemByType(SolraVik.CytoSettings.ChannelTypesEnum.TotalFluorescence)
             ' Each particle's value is the maximum of the total fluorescence channel. These values
             ' are summed per set.
             totalFLRedAxis = New SingleAxis(chw, ChannelData.ParameterSelector.p_Max, _wf.Datafile.CytoSettings)
@@ -127,7 +127,7 @@ Public Class StatisticsDataModel
 
     Private Sub AddSetsInfo(sets As SetsList, tbl As DataTable, barData As PlotModel)
 
-        Dim flRd As Parameters = ChannelData.getParameterFromName("Total")
+        Dim flRd As ChannelData.ParameterSelector = ChannelData.getParameterFromName("Total")
         Dim data As ObservableCollection(Of SetBarDataInfo) = New ObservableCollection(Of SetBarDataInfo)
         ' Indexed by particle index. A set index outside this array throws, and only that set is
         ' skipped.

@@ -23,8 +23,8 @@ Public Class ThumbnailProvider
     ''' </summary>
     Public Sub updateSet()
         Dim inSet As New HashSet(Of Integer)(_workfile.SelectedSet.ParticleIndices)
-        For Each item In Me
-            item.InSet = inSet.Contains(item.Particle.Index)
+        For Each thumb In Me
+            thumb.InSet = inSet.Contains(thumb.Particle.Index)
         Next
         OnCollectionChanged(New NotifyCollectionChangedEventArgs(NotifyCollectionChangedAction.Reset))
     End Sub
