@@ -117,6 +117,57 @@ Public Class GuiTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ChannelParameterSelector_Dropdowns_ReturnChosenAxis()
+        Using frm As New Form, sel As New ctrlChannelParameterSelector(_cs, ctrlChannelParameterSelector.channelParameterSelectorMode.dropdowns)
+            frm.Controls.Add(sel)
+            frm.Show()
+            Dim channel As ChannelWrapper = Nothing, parameter As ChannelData.ParameterSelector = -1
+            AddHandler sel.NewChannel, Sub(ByRef c) channel = c
+            AddHandler sel.NewParameter, Sub(ByRef p) parameter = p
+            Dim channels = AllControls(sel).OfType(Of ctrlChannelComboBox)().Single()
+            Dim parameters = AllControls(sel).OfType(Of ctrlParameterComboBox)().Single()
+            Assert.Equal(_cs.ChannelList.Select(Function(c) c.ToString()), channels.Items.Cast(Of String))
+            Assert.Equal(ChannelData.ParameterNames, parameters.Items.Cast(Of String))
+            Assert.False(sel.isComplete)
+            channels.SelectedIndex = 1
+            parameters.SelectedIndex = Array.IndexOf(ChannelData.ParameterNames, "Length")
+            Application.DoEvents()
+            Assert.Same(_cs.ChannelList(1), channel)
+            Assert.Equal(ChannelData.ParameterSelector.Length, parameter)
+            Assert.True(sel.isComplete)
+            Assert.Same(_cs.ChannelList(1), sel.Axis.Channel)
+            Assert.Equal(ChannelData.ParameterSelector.Length, sel.Axis.Parameter)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ParameterChannelSelectorTable_ReturnsCheckedCells()
+        Using frm As New Form, table As New ctrlParameterChannelSelectorTable(_cs)
+            frm.Controls.Add(table)
+            frm.Show()
+            Dim grid = AllControls(table).OfType(Of DataGridView)().Single()
+            Assert.Equal(_cs.ChannelList.Count + 1, grid.ColumnCount)
+            grid.Rows(2).Cells(3).Value = True ' parameter 2, channel 2
+            Dim sel = table.getSelectionArray()
+            Assert.Equal(ChannelData.ParameterNames.Length, sel.GetLength(0))
+            Assert.Equal(_cs.ChannelList.Count, sel.GetLength(1))
+            Assert.True(sel(2, 2))
+            Assert.Equal(1, sel.Cast(Of Boolean).Count(Function(b) b))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SmallWidgets_Open()
+        Using frm As New Form, tt As New TimeText With {.Maximum = 100}, cb As New CheckButton With {.Location = New Point(0, 40), .Checked = True}
+            frm.Controls.AddRange({tt, cb})
+            frm.Show()
+            Application.DoEvents()
+            tt.TotalSeconds = 150
+            Assert.Equal(100, tt.TotalSeconds) ' kept to the maximum
+        End Using
+    End Sub
+
     Private Shared Iterator Function AllControls(root As Control) As IEnumerable(Of Control)
         For Each c As Control In root.Controls
             Yield c
