@@ -86,6 +86,21 @@ Namespace CytoSettings
             _hasaPIC = b
         End Sub
 
+        ''' <summary>The instrument's name and serial number as the folder database's columns.</summary>
+        <System.ComponentModel.DisplayName("Machine"), System.ComponentModel.Category("Instrument")>
+        Public ReadOnly Property InstrumentName As String
+            Get
+                Return name
+            End Get
+        End Property
+
+        <System.ComponentModel.DisplayName("Serial number"), System.ComponentModel.Category("Instrument")>
+        Public ReadOnly Property InstrumentSerialNumber As String
+            Get
+                Return SerialNumber
+            End Get
+        End Property
+
         Public ReadOnly Property hasaPIC As Boolean
             Get
                 Return _hasaPIC
@@ -127,6 +142,7 @@ Namespace CytoSettings
         ''' of an instrument with separate high and low PMTs joined into a summed and a filtered channel.
         ''' In Optical_debugging mode every visible hardware channel as it is.
         ''' </summary>
+        <System.ComponentModel.Browsable(False)>
         Public ReadOnly Property ChannelList As List(Of ChannelWrapper)
             Get
                 If _channelList Is Nothing Then _channelList = BuildChannelList()
@@ -138,7 +154,8 @@ Namespace CytoSettings
             Dim list As New List(Of ChannelWrapper)
             If channels Is Nothing Then Return list
             For i As Integer = 0 To channels.Length - 1
-                channels(i).HardwareIndex = i
+                channels(i).HFIndex = i
+                channels(i).LFIndex = i
             Next
             Dim userMode As Boolean = _visualisationMode <> ChannelAccessMode.Optical_debugging
             Dim fwsL As Integer = Array.FindIndex(channels, Function(c) c.Channel_Type = ChannelTypesEnum.FWSL)
@@ -161,6 +178,10 @@ Namespace CytoSettings
                     If lf Is Nothing Then
                         list.Add(New ChannelWrapper(i, list.Count, c, LineTypeEnum.StraightLine))
                     Else
+                        c.LFIndex = Array.IndexOf(channels, lf)
+                        lf.HFIndex = i
+                        c.SolraVikOpticalUnitProperty = PMTOptionsEnum.AdjustablePMTs_seperateHighLowPMTS
+                        lf.SolraVikOpticalUnitProperty = PMTOptionsEnum.AdjustablePMTs_seperateHighLowPMTS
                         list.Add(New ChannelWrapper(New VirtualHFSummedChannelInfo(baseName, c.color, c, lf), list.Count, LineTypeEnum.StraightLine))
                         list.Add(New ChannelWrapper(New VirtualLFFilteredChannelInfo(baseName, c.color, c, lf), list.Count, LineTypeEnum.stripe))
                     End If
@@ -186,25 +207,34 @@ Namespace CytoSettings
 #End Region
 
         ''' <summary>
-        ''' The millivolts of each raw ADC byte value (0…255) for a data conversion. The logarithmic
-        ''' conversions span four decades below the reference voltage (64 steps a decade); the linear
-        ''' ones divide the reference voltage in 256 steps, shifted down by 8 bits for the low range and
-        ''' by one bit less for each step up to the high range.
+        ''' The millivolts of each raw ADC byte value (0…255) for a data conversion: the lowest 16-bit
+        ''' sample the instrument codes as that byte (the codings Data.Generator writes), the 16-bit
+        ''' range spanning the reference voltage. A byte no sample is coded as keeps the value below it.
         ''' </summary>
         Public Function mV_lookupNew(c As MeasurementSettings.LogConversion) As Single()
             If _mVTables Is Nothing Then _mVTables = New Dictionary(Of MeasurementSettings.LogConversion, Single())
             Dim table As Single() = Nothing
             If _mVTables.TryGetValue(c, table) Then Return table
-            Dim vrefmV As Double = If(Vref_V > 0, Vref_V, 2.5) * 1000
+            Dim mVPerStep As Double = If(Vref_V > 0, Vref_V, 2.5) * 1000 / 65536
+            Dim lowest(255) As Integer
+            For b As Integer = 0 To 255
+                lowest(b) = -1
+            Next
+            For v As Integer = 65535 To 0 Step -1
+                Dim u As UShort = CUShort(v)
+                Select Case c
+                    Case MeasurementSettings.LogConversion.OriginalLog
+                        lowest(Data.Generator.OriginalLogConversion(u)) = v
+                    Case MeasurementSettings.LogConversion.Decade16_3bLog
+                        lowest(Data.Generator.Decade163bLogConversion(u)) = v
+                    Case Else
+                        lowest(Data.Generator.Convert8BitLinear_Shift(u, c - MeasurementSettings.LogConversion.Linear8Bit_low)) = v
+                End Select
+            Next
             ReDim table(255)
             For b As Integer = 0 To 255
-                Select Case c
-                    Case MeasurementSettings.LogConversion.OriginalLog, MeasurementSettings.LogConversion.Decade16_3bLog
-                        table(b) = CSng(vrefmV * Math.Pow(10, (b - 255) / 64.0))
-                    Case Else
-                        Dim shift As Integer = c - MeasurementSettings.LogConversion.Linear8Bit_low
-                        table(b) = CSng(b * vrefmV / 256 / Math.Pow(2, 8 - shift))
-                End Select
+                If lowest(b) < 0 AndAlso b > 0 Then lowest(b) = lowest(b - 1)
+                table(b) = CSng(Math.Max(lowest(b), 0) * mVPerStep)
             Next
             _mVTables(c) = table
             Return table
