@@ -912,6 +912,14 @@ Partial Public Class MainWindow
         End Try
     End Sub
 
+    ''' <summary>
+    ''' The preferences changed the database folders: store them, and let the database view rescan.
+    ''' </summary>
+    Private Sub resetDBfolders()
+        Serializing.Serializing.SaveToFile(dbfoldersfile, _databaseView.SourceFolders)
+        _databaseView.SourceFolders.reload()
+    End Sub
+
     Private Sub DbViewSelectFolderHandler() Handles _databaseView.DbViewSelectFolders
         DisplayPreferences(PreferencesTabPages_t.Folders)
     End Sub
