@@ -916,7 +916,7 @@ Partial Public Class MainWindow
     ''' The preferences changed the database folders: store them, and let the database view rescan.
     ''' </summary>
     Private Sub resetDBfolders()
-        Serializing.Serializing.SaveToFile(dbfoldersfile, _databaseView.SourceFolders)
+        Serializing.SaveToFile(dbfoldersfile, _databaseView.SourceFolders)
         _databaseView.SourceFolders.reload()
     End Sub
 
