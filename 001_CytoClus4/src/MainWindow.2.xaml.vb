@@ -16,14 +16,4 @@ Partial Public Class MainWindow
         initStatusBar()
         GUIFileOpen()
     End Function
-
-    ''' <summary>
-    ''' The preferences' "reset database folders": the stored folder list goes and the file table
-    ''' empties.
-    ''' </summary>
-    Private Sub resetDBfolders()
-        If IO.File.Exists(dbfoldersfile) Then IO.File.Delete(dbfoldersfile)
-        _databaseView.CleanUpdateAllDb(New List(Of String))
-    End Sub
-
 End Class
