@@ -269,12 +269,12 @@ Public Class WorkFile
 
 
             Dim particleCopy As Particle = _datafile.SplittedParticles(0)
-            Dim chanDataCopy As ChannelData = particleCopy.ChannelData
+            Dim chanDataCopy = particleCopy.ChannelData
             Dim aantal As Integer = chanDataCopy.Length
 
             Dim nr As Integer = _datafile.SplittedParticles.Length
 
-            Dim nrPars As Integer = Channel.ChannelData.ParameterNames.Length
+            Dim nrPars As Integer = ParticleHandling.Channel.ChannelData.ParameterNames.Length
 
             _tab.reportLoadProgress(35, "Calculating parameters...")
         End If

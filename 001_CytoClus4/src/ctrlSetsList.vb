@@ -289,7 +289,7 @@ Public Class ctrlSetsList
 
     Private Sub tsbAddCombinedSet_Click(sender As Object, e As EventArgs) Handles tsbAddCombinedSet.Click
         Using New ShowWaitCursor
-            Dim listId = _wsc.addCombinedSet()
+            _wsc.addCombinedSet()
             updateSets()
         End Using
     End Sub

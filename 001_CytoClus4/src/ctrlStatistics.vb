@@ -73,7 +73,7 @@ Public Class ctrlStatistics
 
         End If
 
-        ctrlStatGrid.Rows.Add(String.Format("Concentration: {0:0.##} parts/μL", _workfile.Datafile.get_Concentration(concMode)))
+        ctrlStatGrid.Rows.Add(String.Format("Concentration: {0:0.##} parts/μL", _workfile.Datafile.Concentration(concMode)))
 
 
         ' One entry per particle; with no particles the array is empty and getstat gives a NaN
@@ -225,7 +225,7 @@ Public Class ctrlStatistics
             ctrlStatGrid.Rows(set_i).Cells(0).Value = "Current set: " & _workfile.SelectedSet.Name
             ctrlStatGrid.Rows(set_i).DefaultCellStyle.ForeColor = _workfile.SelectedSet.colorOfSet
             ctrlStatGrid.Rows(set_i + 1).Cells(0).Value = Enumerable.Count(_workfile.SelectedSet.ParticleIndices) & " particles"
-            ctrlStatGrid.Rows(set_i + 2).Cells(0).Value = String.Format("Concentration of set: {0:0.##} parts/μL", _workfile.SelectedSet.get_Concentration(_workfile.WorkspaceController.ConcentrationMode))
+            ctrlStatGrid.Rows(set_i + 2).Cells(0).Value = String.Format("Concentration of set: {0:0.##} parts/μL", _workfile.SelectedSet.Concentration(_workfile.WorkspaceController.ConcentrationMode))
         Else 'should not happen, but anyway.
             ' With no selected set nothing is appended, and the next call appends again.
             If _workfile.SelectedSet IsNot Nothing Then
@@ -233,7 +233,7 @@ Public Class ctrlStatistics
                 ctrlStatGrid.Rows.Add("Current set: " & _workfile.SelectedSet.Name)
                 ctrlStatGrid.Rows(ctrlStatGrid.Rows.Count - 1).DefaultCellStyle.ForeColor = _workfile.SelectedSet.colorOfSet
                 ctrlStatGrid.Rows.Add(Enumerable.Count(_workfile.SelectedSet.ParticleIndices) & " particles")
-                ctrlStatGrid.Rows.Add(String.Format("{0:0.##} parts/μL", _workfile.SelectedSet.get_Concentration(_workfile.WorkspaceController.ConcentrationMode)))
+                ctrlStatGrid.Rows.Add(String.Format("{0:0.##} parts/μL", _workfile.SelectedSet.Concentration(_workfile.WorkspaceController.ConcentrationMode)))
             End If
         End If
     End Sub

@@ -199,6 +199,14 @@ Namespace CytoSettings
         End Function
 
         ''' <summary>
+        ''' The channel of this instrument's list that has the description of a channel of another
+        ''' list (another file's settings, a stored plot), or Nothing.
+        ''' </summary>
+        Public Function getChannellistItem(other As ChannelWrapper) As ChannelWrapper
+            Return ChannelList.FirstOrDefault(Function(w) w.Description = other.Description)
+        End Function
+
+        ''' <summary>
         ''' The first channel of the list of this type, or Nothing.
         ''' </summary>
         Public Function getChannellistItemByType(t As ChannelTypesEnum) As ChannelWrapper

@@ -131,7 +131,8 @@ Namespace MeasurementSettings
             Return BlockSize
         End Function
 
-        Public Function getTriggerLevel1mV(cs As SolraVikSetting) As Single
+        Public Function getTriggerLevel1mV(Optional cs As SolraVikSetting = Nothing) As Single
+            If cs Is Nothing Then cs = CytoSettings
             Return CSng(TriggerLevel1e * cs.triggerlevelConstant + cs.triggerlevelOffset)
         End Function
 
@@ -180,8 +181,14 @@ Namespace MeasurementSettings
         End Function
     End Class
 
-    ''' <summary>A pre-selection made by the instrument before smart triggering.</summary>
+    ''' <summary>
+    ''' A pre-selection made by the instrument before smart triggering: particles whose parameter on the
+    ''' channel is at least Minimum.
+    ''' </summary>
     <Serializable()>
     Public Class PreSiftSetting
+        Public Channel As ChannelWrapper
+        Public Parameter As ChannelData.ParameterSelector
+        Public Minimum As Single
     End Class
 End Namespace
