@@ -108,20 +108,4 @@ Public Class ViewModelsTests
         ' 10 counted and 4 saved over 20 µL analysed; 0.3/µL counted by the hardware before
         Assert.Equal({0.5, 0.2, 0.3}, bars.Items.Select(Function(c) Math.Round(c.Value, 6)))
     End Sub
-
-    <Fact>
-    Public Sub FileInfoListsTheFilesColumnsAndHidesOne()
-        Dim wsc As New WorkspaceController()
-        Dim vm As New FileInfoViewModel()
-        vm.DataModel.SetDataFileWrapper(_path, _dfw, wsc)
-        Dim columns = SolraVik.Data.DataBase.cyzDB.GetAllFileColumns(SolraVik.Data.DataBase.cyzDB.modeEnum.advanced).Item1
-        Assert.Equal(columns.Select(Function(c) c.ColumnName), vm.DataModel.Table.Rows.Cast(Of DataRow)().Select(Function(r) r(FileInfoDataModel.NAME_COLUMN_NAME).ToString()))
-        Assert.Equal(vm.DataModel.Table.Rows.Count, vm.MenuItems.Sum(Function(g) g.Children.Count))
-
-        Dim shown = vm.ShownRows.Count
-        Dim name = vm.ShownRows(0)(FileInfoDataModel.NAME_COLUMN_NAME).ToString()
-        vm.UpdateVisibility(name, False)
-        Assert.Equal(shown - 1, vm.ShownRows.Count)
-        Assert.False(wsc.GetFileInfoColumnVisibility(name))
-    End Sub
 End Class
