@@ -48,7 +48,7 @@ Public Class GPSMDIItem
     End Sub
 
 
-    Public ReadOnly Property Viewer() As ctrlHistogram
+    Public ReadOnly Property Viewer() As SolraVik.GUI.ctrlGPS
         Get
             Return WinControl
         End Get
@@ -56,7 +56,7 @@ Public Class GPSMDIItem
 
     Protected Overrides ReadOnly Property WinControl() As Windows.Forms.UserControl
         Get
-            Return DirectCast(WPFControl, HistMDI).Viewer
+            Return DirectCast(WPFControl, GPSMDI).Viewer
         End Get
     End Property
 

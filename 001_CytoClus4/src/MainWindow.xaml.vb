@@ -1094,7 +1094,7 @@ Partial Public Class MainWindow
         ' Nothing is returned when none exists, and resumeWorkspace then loads nothing.
         Dim file As String = Dirs.stdWorkspaceDirPath + "autoresume_" & serNr
 
-        If My.Computer.FileSystem.FileExists(Dirs.stdWorkspaceDirPath + "\autoresume_" & serNr) Then
+        If My.Computer.FileSystem.FileExists(file) Then
             Return file
         Else
             Return Nothing

@@ -307,7 +307,7 @@ Imports SolraVik.Serializing
             End If
             ' There is one autoresume file per instrument serial number, with no extension,
             ' e.g. serial "1234" gives stdWorkspaceDirPath\autoresume_1234.
-            Save(Dirs.stdWorkspaceDirPath + "\" + "autoresume_" + Cytosettings.SerialNumber)
+            Save(Dirs.stdWorkspaceDirPath + "autoresume_" + Cytosettings.SerialNumber)
         Catch ex As Exception
             ' Save errors are logged and shown but not rethrown, so callers continue as if the
             ' save succeeded.
