@@ -304,4 +304,13 @@ Public Class SetsTests
         Dim file = WriteCC3Workspace("ELLIPSE", 1, 2, 0)
         Assert.Throws(Of CC3WorkspaceReader.GateNotSupportedException)(Function() New CC3WorkspaceReader(file, _dfw))
     End Sub
+
+    <Fact>
+    Public Sub PlotNamesAreTheOnesTheApplicationSelectsSpecialPlotsBy()
+        Dim cs = Machines.Galraren()
+        cs.setChannelVisualisationMode(ChannelAccessMode.Optical_debugging)
+        Dim fwsl = cs.getChannellistItemByType(ChannelTypesEnum.FWSL), fwsr = cs.getChannellistItemByType(ChannelTypesEnum.FWSR)
+        Assert.Equal("Total  FWS L - Total  FWS R", New DotPlotDefinition(New SingleAxis(fwsl, ChannelData.ParameterSelector.Total, cs), New SingleAxis(fwsr, ChannelData.ParameterSelector.Total, cs)).Name)
+        Assert.Equal("Maximum [mV] FWS L - Maximum [mV] FWS R", New DotPlotDefinition(New SingleAxis(fwsl, ChannelData.ParameterSelector.Maximum, cs), New SingleAxis(fwsr, ChannelData.ParameterSelector.Maximum, cs)).Name)
+    End Sub
 End Class

@@ -69,9 +69,18 @@ Namespace Data.Analysis
             End Get
         End Property
 
+        ''' <summary>
+        ''' Parameter, unit and channel, as the application names its special plots: "Total  FWS L",
+        ''' "Maximum [mV] FWS L". The parameters that are a sample of the pulse are in mV.
+        ''' </summary>
         Public Overrides ReadOnly Property Name As String
             Get
-                Return _channel.ChannelInfo.name & " " & ChannelData.ParameterNames(_parameter)
+                Dim unit As String = ""
+                Select Case _parameter
+                    Case ChannelData.ParameterSelector.Maximum, ChannelData.ParameterSelector.Average, ChannelData.ParameterSelector.Minimum, ChannelData.ParameterSelector.First, ChannelData.ParameterSelector.Last
+                        unit = "[mV]"
+                End Select
+                Return ChannelData.ParameterNames(_parameter) & " " & unit & " " & _channel.ChannelInfo.name
             End Get
         End Property
 
