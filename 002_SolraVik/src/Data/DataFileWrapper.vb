@@ -24,7 +24,7 @@ Namespace Data
             Err
         End Enum
 
-        ''' <summary>Relative difference between counted and pre-measured concentration that counts as an error.</summary>
+        ''' <summary>Relative difference between counted and pre-measured concentration that counts as a mismatch.</summary>
         Private Const MAX_CONCENTRATION_MISMATCH As Double = 0.3
 
         Private ReadOnly _df As DataFile
@@ -197,16 +197,16 @@ Namespace Data
         End Property
 
         ''' <summary>
-        ''' Err when the pre-measured concentration differs more than 30% from the counted one,
-        ''' Warning when no volume was analysed.
+        ''' Err when no volume was analysed (no concentration), Warning when the pre-measured
+        ''' concentration differs more than 30% from the counted one (as sensorChecks reports them).
         ''' </summary>
         <Browsable(False)>
         Public ReadOnly Property ConcentrationHealthStatus As ConcentrationHealthStatusEnum
             Get
-                If analyzedVolume <= 0 Then Return ConcentrationHealthStatusEnum.Warning
+                If analyzedVolume <= 0 Then Return ConcentrationHealthStatusEnum.Err
                 Dim pre = Concentration(ConcentrationModeEnum.Pre_measurement_PIC)
                 Dim counted = Concentration(ConcentrationModeEnum.cytometer)
-                If pre > 0 AndAlso Math.Abs(counted - pre) / pre > MAX_CONCENTRATION_MISMATCH Then Return ConcentrationHealthStatusEnum.Err
+                If pre > 0 AndAlso Math.Abs(counted - pre) / pre > MAX_CONCENTRATION_MISMATCH Then Return ConcentrationHealthStatusEnum.Warning
                 Return ConcentrationHealthStatusEnum.OK
             End Get
         End Property
