@@ -80,7 +80,15 @@ Namespace GUI
 
                 AddHandler btnBrowse.Click,
                     Sub()
-                        Using fd As FileDialog = If(IsSaveDialog, CType(New SaveFileDialog, FileDialog), New OpenFileDialog)
+                        Dim fd As FileDialog
+                        Try
+                            fd = If(IsSaveDialog, CType(New SaveFileDialog, FileDialog), New OpenFileDialog)
+                        Catch ex As ArgumentException ' Mono's file dialog fails where a mount point is listed twice
+                            btnBrowse.Enabled = False
+                            MessageBox.Show(frm, "The file browser cannot open here (" & ex.Message & "). Type the file name instead.", FileDlgCaption)
+                            Return
+                        End Try
+                        Using fd
                             fd.Title = FileDlgCaption
                             fd.Filter = FileDlgFilter
                             fd.FilterIndex = cmbType.SelectedIndex + 1
