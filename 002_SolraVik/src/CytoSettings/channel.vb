@@ -21,8 +21,9 @@ Namespace CytoSettings
         Image
         Length
         Event_Length
-        TotalFluorescence
         Curvature
+        ''' <summary>The total (red) fluorescence the statistics sum per set: the FL Red channel.</summary>
+        TotalFluorescence = FLRed
     End Enum
 
     ''' <summary>
