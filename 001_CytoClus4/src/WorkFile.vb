@@ -434,7 +434,7 @@ Public Class WorkFile
             ' forwarded to the controller. Without XML, the stored cc4set is used directly.
             Dim CC3Reader As New SolraVik.Data.Analysis.CC3WorkspaceReader(Datafile)
 
-            For i As Integer = 0 To CC3Reader.Workspace.Sets.Count
+            For i As Integer = 0 To CC3Reader.Workspace.Sets.Count - 1
                 Dim CC3Set As SolraVik.Data.Analysis.CytoSet = CC3Reader.Workspace.Sets(i)
                 If CC3Set IsNot Nothing Then
                     If TypeOf CC3Set Is gateBasedSet Then
