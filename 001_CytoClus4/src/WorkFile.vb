@@ -668,6 +668,10 @@ Public Class WorkFile
         For Each f In MDIItems
             f.updateSetsVisibleChanged()
         Next
+
+        If _statsDataModel IsNot Nothing Then
+            _statsDataModel.updateSetsVisibleChanged()
+        End If
     End Sub
 
     Public Sub updateSetsIndicesChanged()
