@@ -1207,7 +1207,7 @@ Public Class WorkFile
     Public Sub ShowIIFImage(ByVal particle As ImagedParticle, ByVal addNew As Boolean)
 
         ' A particle already shown in any viewer only beeps.
-        If _ImageMDIWindows.Contains(particle.ID) Then
+        If _imageViewers.Exists(Function(v) v.ParticleID = particle.ID) Then
             Beep()
             Return
         End If
