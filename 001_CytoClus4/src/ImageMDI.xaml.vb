@@ -541,6 +541,7 @@ Public Class ImageMDI
     Private _imageSource As ImageSource
 
     Public Sub updateImage()
+        btnScalebar.IsChecked = _imagedParticle.ImageHandling.Scalebar
         ' The raw image is shown when requested, and also whenever there is no background to crop
         ' against.
         If (ShowOriginal OrElse _workfile.Datafile.CytoSettings.iif.Background Is Nothing) Then
