@@ -1005,6 +1005,7 @@ Imports SolraVik.Serializing
         Next
 
         SelectSet(0)
+        RaiseEvent updateMultiFileStats()
     End Sub
 
     Public Sub deleteSet(ByVal listId As Integer)
