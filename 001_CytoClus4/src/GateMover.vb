@@ -39,15 +39,15 @@ Public MustInherit Class GateMover
     End Sub
 
     ''' <summary>
-    ''' The range-gate branch compares axis references with Is, so a range gate goes to the X mover
-    ''' only when its Axis is this very xAxis instance; any other axis goes to the Y mover. Gate
-    ''' types with no mover throw NotSupportedException.
+    ''' A range gate goes to the X mover when its Axis equals xAxis (by value, as HasAxis
+    ''' compares); any other axis goes to the Y mover. Gate types with no mover throw
+    ''' NotSupportedException.
     ''' </summary>
     Public Shared Function Create(ByVal gateDef As Gate, ByVal xAxis As SolraVik.Data.Analysis.Axis, ByVal yaxis As SolraVik.Data.Analysis.Axis, ByVal graph As ZedGraphControl, ByVal color As Color, ByVal alpha As Integer) As GateMover
         Select Case gateDef.Type
             Case GateType.RangeGate
                 Dim range As RangeGate = DirectCast(gateDef, RangeGate)
-                If range.Axis Is xAxis Then
+                If range.Axis = xAxis Then
                     Return New GateMover_RangeX(New RangeGate(range), xAxis, graph, color, alpha)
                 Else
                     Return New GateMover_RangeY(New RangeGate(range), yaxis, graph, color, alpha)
