@@ -459,6 +459,7 @@ Namespace Data.Analysis
                         s.ratioMin = upperLimit + 0.000001F
                         s.ratioMax = Single.MaxValue
                 End Select
+                s.Invalid = True
                 s.RecalculateParticleIndices()
             Next
         End Sub
