@@ -374,7 +374,7 @@ Imports SolraVik.Serializing
         Dim cancellation As New CancellationTokenSource()
         Interlocked.Increment(fileLoadingCount)
         Try
-            Await wf.loadFileAsync(New CancellationTokenSource())
+            Await wf.loadFileAsync(cancellation)
             Await Task.Run(Sub() wf.ReloadWorkFile())
             If cancellation.IsCancellationRequested Then
                 wf.closeMe()
