@@ -438,6 +438,8 @@ Imports SolraVik.Serializing
     End Sub
 
     Public Sub saveLayout(dockingManager As DockingManager)
+        ' A reset layout stored by SaveAutoResume is kept until the reloaded workspace shows it.
+        If _ClearLayout Then Return
         Dim serializer As XmlLayoutSerializer = New XmlLayoutSerializer(dockingManager)
         _avalonLayoutVersioned = New LayoutVersioned
         ' The serializer writes into a new LayoutVersioned, replacing the stored layout and
