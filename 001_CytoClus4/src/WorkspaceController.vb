@@ -257,10 +257,10 @@ Imports SolraVik.Serializing
         If (dialog.ShowDialog() = Windows.Forms.DialogResult.OK) Then
             LastSavedAs = dialog.FileName
             SaveThisWorkspace()
+            Return dialog.FileName
         End If
-        ' The name is returned whether or not the user confirmed; only LastSavedAs shows that
-        ' a save happened.
-        Return dialog.FileName
+        ' Cancelled: no file was written.
+        Return ""
     End Function
 
 
