@@ -766,6 +766,7 @@ Partial Public Class MainWindow
             Exit Sub
         End If
 
+        w.LastSavedAs = filename
         Await loadWorkspaceAsync(w)
         addMostRecentWorkspace(filename)
         GUIFileOpen()
@@ -1193,7 +1194,6 @@ Partial Public Class MainWindow
 
         If dlg.ShowDialog Then
             openWorkspaceFromPath(dlg.FileName)
-            _wsc.LastSavedAs = dlg.FileName
         End If
     End Sub
 
