@@ -767,6 +767,9 @@ Partial Public Class MainWindow
         End If
 
         w.LastSavedAs = filename
+        ' The opened workspace replaces the current one, as a new or resumed workspace does.
+        saveWorkSpace(True)
+        closeWorkspace()
         Await loadWorkspaceAsync(w)
         addMostRecentWorkspace(filename)
         GUIFileOpen()
