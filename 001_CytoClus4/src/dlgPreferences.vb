@@ -101,8 +101,6 @@ Public Class dlgPreferences
             chkOverrideBeamWidth.Checked <> My.Settings.EnableOverrideBeamwidth OrElse
             nudBeamWidth.Value <> CDec(My.Settings.OverrideBeamWidth) OrElse
             chkSpikeFilter.Checked <> My.Settings.EnableAlterelIISpikeFilter
-        ' The spike filter changes the images, so their croppings are redone.
-        InvalidateAllCroppedImages = chkSpikeFilter.Checked <> My.Settings.EnableAlterelIISpikeFilter
         My.Settings.EnableParticleReducer = chkParticleReducer.Checked
         My.Settings.ParticleReducerAmount = CInt(nudParticleReducer.Value)
         My.Settings.EnableOverrideCorespeed = chkOverrideCoreSpeed.Checked
