@@ -369,6 +369,8 @@ Public Class ctrlPlotListBox
     Public Event PlotSelected(ByVal def As DotPlotDefinition)
 
     Private _dataProvider As PlotListBoxDataProvider
+    ''' <summary>The definitions behind the rows, in row order.</summary>
+    Private _rowDefinitions As New List(Of DotPlotDefinition)
 
     ''' <summary>
     ''' The provider is initialised here, so callers pass one on which init has not yet run. It is
@@ -383,7 +385,10 @@ Public Class ctrlPlotListBox
         _dataProvider.init(machineInfo)
         ' Only entries that pass checkEntry get a row.
         For i As Integer = 0 To dataProvider.Definitions.Count - 1
-            If checkEntry(dataProvider.Definitions.Item(i), machineInfo) Then ListBox1.Items.Add(dataProvider.StringList.Item(i))
+            If checkEntry(dataProvider.Definitions.Item(i), machineInfo) Then
+                ListBox1.Items.Add(dataProvider.StringList.Item(i))
+                _rowDefinitions.Add(dataProvider.Definitions.Item(i))
+            End If
         Next
     End Sub
 
@@ -443,9 +448,7 @@ Public Class ctrlPlotListBox
     Private Sub ListBox1_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListBox1.SelectedIndexChanged
         ' SelectedIndex is -1 when the selection is cleared.
         If ListBox1.SelectedIndex <> -1 Then
-            ' The row index is used directly as the index into Definitions, which is read afresh.
-            ' For PopularPlots this rebuilds the list on each selection.
-            RaiseEvent PlotSelected(_dataProvider.Definitions.Item(ListBox1.SelectedIndex))
+            RaiseEvent PlotSelected(_rowDefinitions(ListBox1.SelectedIndex))
         End If
     End Sub
 

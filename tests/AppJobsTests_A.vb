@@ -1,0 +1,52 @@
+Imports System.Windows.Forms
+Imports CytoClus4
+Imports SolraVik.CytoSettings
+Imports SolraVik.Data.Analysis
+Imports SolraVik.Data.ParticleHandling.Channel
+Imports SolraVik.PlotSettings
+Imports Xunit
+
+''' <summary>Application jobs 1-4, 16, 17 (start, files, workspaces, add plot, preferences, help).</summary>
+Public Class AppJobsTests_A
+
+    ''' <summary>A list source giving fixed definitions, as the presets and the often-used plots do.</summary>
+    Private Class FixedPlots
+        Inherits ctrlPlotListBox.PlotListBoxDataProvider
+        Private ReadOnly _defs As List(Of DotPlotDefinition)
+        Public Sub New(defs As List(Of DotPlotDefinition))
+            _defs = defs
+        End Sub
+        Public Overrides Sub init(machineInfo As SolraVikSetting)
+        End Sub
+        Public Overrides ReadOnly Property Definitions As List(Of DotPlotDefinition)
+            Get
+                Return _defs
+            End Get
+        End Property
+        Public Overrides ReadOnly Property StringList As List(Of String)
+            Get
+                Return _defs.Select(Function(d) d.Name).ToList()
+            End Get
+        End Property
+    End Class
+
+    <Fact>
+    Public Sub PlotListGivesThePlotOfTheChosenRowWhenAnEntryIsLeftOut()
+        Dim cs = Machines.getCytoSettings(Machines.Galdera_SerNr)
+        ' an often-used plot of another instrument, on a channel this one lacks
+        Dim other = Machines.getCytoSettings(Machines.Garnetia_SerNr)
+        Dim foreign = other.ChannelList.First(Function(c) cs.getChannellistItem(c) Is Nothing)
+        Dim shown = cs.ChannelList.Where(Function(c) c.ChannelInfo IsNot Nothing AndAlso c.ChannelInfo.visible).ToList()
+        Dim leftOut As New DotPlotDefinition(New SingleAxis(foreign, ChannelData.ParameterSelector.PeakValue, other), New SingleAxis(other.ChannelList(0), ChannelData.ParameterSelector.PeakValue, other))
+        Dim wanted As New DotPlotDefinition(New SingleAxis(shown(0), ChannelData.ParameterSelector.PeakValue, cs), New SingleAxis(shown(1), ChannelData.ParameterSelector.PeakValue, cs))
+        Using list As New ctrlPlotListBox(cs, New FixedPlots(New List(Of DotPlotDefinition) From {leftOut, wanted}))
+            Dim box = CType(list.Controls.Find("ListBox1", True).Single(), ListBox)
+            Assert.Equal({wanted.Name}, box.Items.Cast(Of String)())
+            Dim picked As DotPlotDefinition = Nothing
+            AddHandler list.PlotSelected, Sub(d) picked = d
+            box.SelectedIndex = 0
+            Assert.Same(wanted, picked)
+        End Using
+    End Sub
+
+End Class
