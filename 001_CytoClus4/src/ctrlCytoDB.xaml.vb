@@ -516,6 +516,7 @@ Public Class ctrlCytoDB
 
     Public Sub loadLayout(ByVal columnSettingsPath As String)
         _columnSettingsPath = columnSettingsPath
+        _dataBaseViewSettings = Nothing
         loadLayout()
     End Sub
 
