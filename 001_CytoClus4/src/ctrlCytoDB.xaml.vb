@@ -528,10 +528,11 @@ Public Class ctrlCytoDB
             'nevermind setting have not yet been saved
         End Try
 
-        ' Missing, unreadable or older settings give empty settings. saveLayout at the end writes
-        ' the grid's current state back, so the file then matches the present columns.
+        ' Missing, unreadable or older settings give the database view's default columns, grouped
+        ' by folder. saveLayout at the end writes the grid's current state back, so the file then
+        ' matches the present columns.
         If _dataBaseViewSettings Is Nothing OrElse _dataBaseViewSettings.Version.needsUpgrade(DatabaseViewSettings.CURRENT_VERSION) Then
-            _dataBaseViewSettings = New DatabaseViewSettings(DatabaseViewSettings.initMode.empty)
+            _dataBaseViewSettings = New DatabaseViewSettings(DatabaseViewSettings.initMode.db)
         End If
 
         updateFileColumnsVisibility()
