@@ -766,6 +766,10 @@ Partial Public Class MainWindow
             Exit Sub
         End If
 
+        w.LastSavedAs = filename
+        ' The opened workspace replaces the current one, as a new or resumed workspace does.
+        saveWorkSpace(True)
+        closeWorkspace()
         Await loadWorkspaceAsync(w)
         addMostRecentWorkspace(filename)
         GUIFileOpen()
@@ -1193,7 +1197,6 @@ Partial Public Class MainWindow
 
         If dlg.ShowDialog Then
             openWorkspaceFromPath(dlg.FileName)
-            _wsc.LastSavedAs = dlg.FileName
         End If
     End Sub
 

@@ -257,10 +257,10 @@ Imports SolraVik.Serializing
         If (dialog.ShowDialog() = Windows.Forms.DialogResult.OK) Then
             LastSavedAs = dialog.FileName
             SaveThisWorkspace()
+            Return dialog.FileName
         End If
-        ' The name is returned whether or not the user confirmed; only LastSavedAs shows that
-        ' a save happened.
-        Return dialog.FileName
+        ' Cancelled: no file was written.
+        Return ""
     End Function
 
 
@@ -374,7 +374,7 @@ Imports SolraVik.Serializing
         Dim cancellation As New CancellationTokenSource()
         Interlocked.Increment(fileLoadingCount)
         Try
-            Await wf.loadFileAsync(New CancellationTokenSource())
+            Await wf.loadFileAsync(cancellation)
             Await Task.Run(Sub() wf.ReloadWorkFile())
             If cancellation.IsCancellationRequested Then
                 wf.closeMe()
@@ -438,6 +438,8 @@ Imports SolraVik.Serializing
     End Sub
 
     Public Sub saveLayout(dockingManager As DockingManager)
+        ' A reset layout stored by SaveAutoResume is kept until the reloaded workspace shows it.
+        If _ClearLayout Then Return
         Dim serializer As XmlLayoutSerializer = New XmlLayoutSerializer(dockingManager)
         _avalonLayoutVersioned = New LayoutVersioned
         ' The serializer writes into a new LayoutVersioned, replacing the stored layout and
