@@ -16,6 +16,15 @@ Public Class UtilsTests
         Assert.Equal("set_1_a", UFile.LegalizeName("set/1" & ChrW(0) & "a", "_"c))
     End Sub
 
+    ''' <summary>The build puts the Help menu's documents beside the executable, where DisplayDataPdf opens them (it
+    ''' can't run under Mono itself: Mono has no System.Deployment).</summary>
+    <Fact>
+    Public Sub HelpDocumentsLieBesideTheExecutable()
+        For Each pdf In {"DataExport.pdf", "CytoClusEquations.pdf", "MoreInFocus.pdf"}
+            Assert.True(File.Exists(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, pdf)), pdf)
+        Next
+    End Sub
+
     Private Shared Sub CollectPlaced(n As ImagePacking.BlockInfo, placed As List(Of ImagePacking.BlockInfo))
         If n Is Nothing OrElse Not n.Used Then Return
         If n.Image IsNot Nothing Then placed.Add(n)

@@ -19,7 +19,7 @@ Public Module UFile
         If ApplicationDeployment.IsNetworkDeployed Then
             pdfPath = Path.Combine(ApplicationDeployment.CurrentDeployment.DataDirectory, pdfName)
         Else
-            pdfPath = Path.Combine(Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.CodeBase), pdfName)
+            pdfPath = Path.Combine(Path.GetDirectoryName(New Uri(System.Reflection.Assembly.GetExecutingAssembly.CodeBase).LocalPath), pdfName)
         End If
 
         System.Diagnostics.Process.Start(pdfPath)
