@@ -43,7 +43,7 @@ Namespace CytoSettings
     ''' <summary>
     ''' Virtual channel that keeps both the high- and low-frequency source channels of one detector.
     ''' </summary>
-    Public Class VirtualHFSummedChannelInfo
+    <Serializable()> Public Class VirtualHFSummedChannelInfo
         Inherits VirtualChannelInfo
         Private _HFChannel As channel
         Private _LFChannel As channel
@@ -111,7 +111,7 @@ Namespace CytoSettings
     ''' Same layout as the summed channel, but the sensitivity suffix and laser colour in the name
     ''' come from the LF channel.
     ''' </summary>
-    Public Class VirtualLFFilteredChannelInfo
+    <Serializable()> Public Class VirtualLFFilteredChannelInfo
         Inherits VirtualChannelInfo
         Private _HFChannel As channel
         Private _LFChannel As channel
@@ -171,7 +171,7 @@ Namespace CytoSettings
     ''' Virtual channel for one side of a dual-focus detector, tied to a single hardware channel
     ''' index.
     ''' </summary>
-    Public Class VirtualDualFocusChannelInfo
+    <Serializable()> Public Class VirtualDualFocusChannelInfo
         Inherits VirtualChannelInfo
         Private _HWChannelIndex As Integer
 
@@ -206,7 +206,7 @@ Namespace CytoSettings
     ''' Forward-scatter channel defined by the left and right FWS hardware indices; name and
     ''' Description are always "FWS" and the colour is black.
     ''' </summary>
-    Public Class VirtualFWSCurvatureChannelInfo
+    <Serializable()> Public Class VirtualFWSCurvatureChannelInfo
         Inherits VirtualChannelInfo
 
         Private _FWSLChannelIndex As Integer
