@@ -1431,7 +1431,7 @@ Public Class WorkFile
 
     Public Sub DeleteAllSets()
         ' Only the set with ListID 0 is kept. The list instance is replaced, so references to
-        ' the old list no longer see changes.
+        ' the old list no longer see changes: the 3D plots are handed the new one.
         Dim DefaultSet As CytoSet = _sets.FindSetById(0)
 
         _sets = New SetsList
@@ -1439,6 +1439,9 @@ Public Class WorkFile
 
         For Each Cytogram As DotMDIItem In _Cytograms
             Cytogram.Viewer.ClearCache()
+        Next
+        For Each plot As Plot3DMDIItem In _dot3DPlots
+            plot.Viewer.Sets = _sets
         Next
 
         RecalculateParticleIndices()

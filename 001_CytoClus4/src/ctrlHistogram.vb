@@ -56,6 +56,7 @@ Public Class ctrlHistogram
         btn3Sig.Checked = _definition.ThreeSigmaRange
         btnLogscale.Checked = _definition.LogScale
         btnOverlayNorm.Checked = _definition.OverlayNormalDistribution
+        tsbCumulMode.Checked = _definition.CumulativeMode
 
         ' Setting Text raises TextChanged, which writes the parsed value back to NumberOfBins.
         tsbNumberOfBins.Text = _definition.NumberOfBins
