@@ -179,6 +179,28 @@ Public Class ExportTests
     End Sub
 
     <Fact>
+    Public Sub DatabaseExportDialogsListmodeCsvRunsTheBatch()
+        Dim files = {MakeFile("d1"), MakeFile("d2")}.ToList()
+        Dim sets = MakeSets(New DataFileWrapper(files(0), False))
+        Dim es As ExportSettings
+        Using dlg As New SolraVik.GUI.dlgDBExportNew(New ExportSettings, _cs.ChannelList, 2, sets, _cs, 2, ",", ".", "", True)
+            dlg.Show()
+            Dim find = Function(name As String) dlg.Controls.Find(name, True).Single()
+            find("tbOutputDirectory").Text = _out
+            CType(find("clbExports"), Windows.Forms.CheckedListBox).SetItemChecked(1, True) ' Listmode parameters (CSV)
+            CType(find("clbSets"), Windows.Forms.CheckedListBox).SetItemChecked(1, True) ' big
+            CType(find("OK_Button"), Windows.Forms.Button).PerformClick()
+            es = dlg.ExportSettings
+        End Using
+        ' The database pane exports only while Progress < 1
+        Dim exporter As New MultipleCyzFileExporter(es, 2)
+        Assert.True(exporter.Progress < 1)
+        Assert.Empty(exporter.export(CancellationToken.None, files, sets).errors)
+        Assert.Equal(1.0, exporter.Progress)
+        Assert.Equal(4, File.ReadAllLines(OutFile("d2_big_Listmode.csv")).Length)
+    End Sub
+
+    <Fact>
     Public Sub QueuedExportFinishesAQueueAndCancels()
         Dim es = Settings("big")
         es.ListmodeExport = True : es.ListMode_csv = True

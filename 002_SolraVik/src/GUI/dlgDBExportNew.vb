@@ -342,6 +342,8 @@ Public Class dlgDBExportNew
                     Case ExportType.CYZfile : .CYZFile = exp.Selected
                 End Select
             Next
+            ' The exports chosen are the tasks a batch export runs per file.
+            .nTasks = Me.Exports.Count(Function(exp) exp.Selected)
 
             ' Listmode formats
             For Each exp In Me.ListmodeFormats
