@@ -135,8 +135,12 @@ Public Class DatabaseTests
         Using rec.Db
             rec.Start(Folder("a"))
             Assert.Equal(3L, rec.WaitForUpdate("good.cyz")("Particles"))
-            Assert.True(rec.WaitFor(Function() rec.Events.Any(Function(e) e.Item1 = "error" AndAlso CStr(e.Item2) = Path.Combine(Folder("a"), "bad.cyz"))))
-            Assert.Empty(rec.Rows("updated", "bad.cyz"))
+            Assert.True(rec.WaitFor(Function() rec.Db.InitDone))
+            ' One row read (the good file's) and one error; the error names the path of the unreadable
+            ' file's added row, so the database pane marks that row instead of adding one with no path
+            Assert.Equal({"good.cyz"}, rec.Rows("updated").Select(Function(r) CStr(r("File name"))))
+            Dim bad = rec.Rows("added", "bad.cyz").Single()
+            Assert.Equal({Path.Combine(CStr(bad("Folder path")), CStr(bad("File name")))}, rec.Events.Where(Function(e) e.Item1 = "error").Select(Function(e) CStr(e.Item2)))
         End Using
     End Sub
 

@@ -1150,8 +1150,10 @@ Public Class ctrlCytoDB
                            '-Remove when file doesn't exist (anymore)
                            For Each row As DataRow In db.Rows
                                _busyLabel.Set()
-                               Dim folder As String = row("Folder path")
-                               Dim file As String = row("File name")
+                               ' A row that EntryErrorHandler_Impl made has no folder path or file name (DBNull): as ""
+                               ' it lies in no source folder and goes like any other row outside them.
+                               Dim folder As String = row("Folder path").ToString()
+                               Dim file As String = row("File name").ToString()
                                Dim isInSource As Boolean = False
                                For Each path In sourceFolders
                                    ' A row is kept when its folder path starts with one of the
