@@ -32,7 +32,7 @@ Public Class SettingsTests
         Dim s = Machines.Galraren()
         Assert.Equal({"FWS", "Curvature", "SWS", "FL Yellow", "FL Orange", "FL Red"}, s.ChannelList.Select(Function(w) w.Description).ToArray())
         Assert.Equal(Enumerable.Range(0, 6), s.ChannelList.Select(Function(w) w.ID))
-        Assert.Null(s.getChannellistItemByType(ChannelTypesEnum.FWSL))
+        Assert.Equal(1, s.getChannellistItemByType(ChannelTypesEnum.FWSL).HW_channel_id) ' not in the list: the hardware channel
         Assert.Equal(4, s.getChannellistItemByType(ChannelTypesEnum.FLYellow).HW_channel_id)
 
         s.setChannelVisualisationMode(ChannelAccessMode.Optical_debugging)

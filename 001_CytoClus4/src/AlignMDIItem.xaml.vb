@@ -1,8 +1,8 @@
 Imports SolraVik.PlotSettings
 
 ''' <summary>
-''' Dot plot of FWS peak against Left peak with lower and upper alignment limit lines that the user
-''' can adjust.
+''' Dot plot of FWS L total against FWS R (Left) total with lower and upper alignment limit lines that
+''' the user can adjust.
 ''' </summary>
 Public Class AlignMDIItem
     Inherits DotMDIItem
@@ -17,8 +17,9 @@ Public Class AlignMDIItem
     End Sub
 
     ''' <summary>
-    ''' Throws SolraVikDoesNotHaveThisChannelException when the settings lack an FWS or a Left
-    ''' channel. The X axis is FWS peak value and the Y axis is Left peak value.
+    ''' Throws SolraVikDoesNotHaveThisChannelException when the settings lack an FWS L or a Left
+    ''' channel. The X axis is FWS L total and the Y axis is Left total: the definition is named
+    ''' "Total  FWS L - Total  FWS R", as WorkFile.addCytogram knows the alignment plot.
     ''' </summary>
     Public Shared Function getAlignDef(cytoSettings As SolraVik.CytoSettings.SolraVikSetting) As DotPlotDefinition
         Dim AlignDef As DotPlotDefinition
@@ -26,7 +27,7 @@ Public Class AlignMDIItem
         Dim channelLength As SolraVik.CytoSettings.ChannelWrapper
         Dim channelLeftSettings As SolraVik.CytoSettings.ChannelWrapper
 
-        channelLength = cytoSettings.getChannellistItemByType(SolraVik.CytoSettings.ChannelTypesEnum.FWS)
+        channelLength = cytoSettings.getChannellistItemByType(SolraVik.CytoSettings.ChannelTypesEnum.FWSL)
         channelLeftSettings = cytoSettings.getChannellistItemByType(SolraVik.CytoSettings.ChannelTypesEnum.Left)
 
         'The channels should be there for this machine, if not, throw an exception
@@ -34,9 +35,9 @@ Public Class AlignMDIItem
 
         'Construct the axis and the plot definition
         Dim axisChannel1Settings As SolraVik.Data.Analysis.SingleAxis
-        axisChannel1Settings = New SolraVik.Data.Analysis.SingleAxis(channelLength, SolraVik.Data.ParticleHandling.Channel.ChannelData.ParameterSelector.PeakValue, cytoSettings)
+        axisChannel1Settings = New SolraVik.Data.Analysis.SingleAxis(channelLength, SolraVik.Data.ParticleHandling.Channel.ChannelData.ParameterSelector.IntegratedValue, cytoSettings)
         Dim axisChannel2Settings As SolraVik.Data.Analysis.SingleAxis
-        axisChannel2Settings = New SolraVik.Data.Analysis.SingleAxis(channelLeftSettings, SolraVik.Data.ParticleHandling.Channel.ChannelData.ParameterSelector.PeakValue, cytoSettings)
+        axisChannel2Settings = New SolraVik.Data.Analysis.SingleAxis(channelLeftSettings, SolraVik.Data.ParticleHandling.Channel.ChannelData.ParameterSelector.IntegratedValue, cytoSettings)
         AlignDef = New SolraVik.PlotSettings.DotPlotDefinition(axisChannel1Settings, axisChannel2Settings)
 
         Return AlignDef

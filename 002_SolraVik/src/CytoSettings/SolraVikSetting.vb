@@ -207,10 +207,22 @@ Namespace CytoSettings
         End Function
 
         ''' <summary>
-        ''' The first channel of the list of this type, or Nothing.
+        ''' The first channel of the list of this type, or Nothing. The types no channel is named for are
+        ''' the channels their callers take: the image-focus plot's SideScat and Image are FWS L and FWS R,
+        ''' the alignment plot's Left is FWS R, a range gate's Event_Length is FWS, TotalFluorescence FL Red.
+        ''' A visible hardware channel the list has joined (FWS L, FWS R in the user mode) is given as the
+        ''' hardware channel, numbered as in the Optical_debugging list.
         ''' </summary>
         Public Function getChannellistItemByType(t As ChannelTypesEnum) As ChannelWrapper
-            Return ChannelList.FirstOrDefault(Function(w) w.Channeltype = t)
+            Select Case t
+                Case ChannelTypesEnum.SideScat : t = ChannelTypesEnum.FWSL
+                Case ChannelTypesEnum.Left, ChannelTypesEnum.Image : t = ChannelTypesEnum.FWSR
+                Case ChannelTypesEnum.Event_Length : t = ChannelTypesEnum.FWS
+                Case ChannelTypesEnum.TotalFluorescence : t = ChannelTypesEnum.FLRed
+            End Select
+            Dim w = ChannelList.FirstOrDefault(Function(c) c.Channeltype = t)
+            Dim i = If(w Is Nothing AndAlso channels IsNot Nothing, Array.FindIndex(channels, Function(c) c.visible AndAlso c.Channel_Type = t), -1)
+            Return If(i < 0, w, New ChannelWrapper(i, channels.Take(i).Count(Function(c) c.visible), channels(i), LineTypeEnum.StraightLine))
         End Function
 #End Region
 

@@ -174,12 +174,11 @@ Namespace Data.ParticleHandling
             Return axis.GetValue(Me)
         End Function
 
-        ''' <summary>The first channel data (ChannelList order) of the given channel type.</summary>
+        ''' <summary>The channel data of the settings' channel of the given type (SolraVikSetting.getChannellistItemByType).</summary>
         Public Function getChannelByType(t As ChannelTypesEnum) As ChannelData
-            For i = 0 To _channels.Length - 1
-                If _cytoSettings.ChannelList(i).Channeltype = t Then Return _channels(i)
-            Next
-            Throw New SolraVikDoesNotHaveThisChannelException(t.ToString())
+            Dim w = _cytoSettings.getChannellistItemByType(t)
+            If w Is Nothing Then Throw New SolraVikDoesNotHaveThisChannelException(t.ToString())
+            Return If(w.IsHWChannel, _hardware(w.HW_channel_id), _channels(w.ID))
         End Function
 
         ''' <summary>The raw bytes multiplexed sample by sample over the hardware channels.</summary>
