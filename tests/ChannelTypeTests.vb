@@ -46,6 +46,19 @@ Public Class ChannelTypeTests
     End Sub
 
     <Fact>
+    Public Sub HardwareChannelAxisReadsItsOwnChannelInBothModes()
+        ' CC3WorkspaceReader takes FWS R in the Optical_debugging mode (list position 1: Curvature in the user mode).
+        _cs.setChannelVisualisationMode(ChannelAccessMode.Optical_debugging)
+        Dim axis As New SingleAxis(_cs.getChannellistItemByType(ChannelTypesEnum.FWSR), ChannelData.ParameterSelector.Maximum, _cs)
+        For Each mode In {ChannelAccessMode.User, ChannelAccessMode.Optical_debugging}
+            _cs.setChannelVisualisationMode(mode)
+            Dim p As New Particle(Pulses(200), 1, _cs, Nothing)
+            Assert.Equal(p.ChannelData_Hardware(2)(ChannelData.ParameterSelector.Maximum), axis.GetValue(p))
+            Assert.NotEqual(p.ChannelData_Hardware(1)(ChannelData.ParameterSelector.Maximum), axis.GetValue(p))
+        Next
+    End Sub
+
+    <Fact>
     Public Sub ImageFocusSetsTakeTheImagedParticlesBetweenTheLimits()
         ' FWS R / FWS L maxima well below, at and well above 1; the sets read through a saved data file.
         Directory.CreateDirectory(_dir)

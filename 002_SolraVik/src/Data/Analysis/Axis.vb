@@ -85,7 +85,8 @@ Namespace Data.Analysis
         End Property
 
         Public Overrides Function GetValue(p As Particle) As Single
-            Return p.ChannelData(_channel.ID)(_parameter)
+            ' A hardware channel reads its own hardware data: its ID is its place in the list of the mode it was taken in.
+            Return If(_channel.IsHWChannel, p.ChannelData_Hardware(_channel.HW_channel_id), p.ChannelData(_channel.ID))(_parameter)
         End Function
 
         Protected Overrides Function SameValueAs(other As Axis) As Boolean
