@@ -82,4 +82,10 @@ Public Class ChannelTypeTests
         Assert.Equal({"0", "1", "2"}, sets.Select(Function(s) String.Join(",", s.ParticleIndices)))
     End Sub
 
+    <Fact>
+    Public Sub HighAndLowSensitivityChannelsOfFlRedKeepTheirName()
+        Dim s = Machines.Eijsden()
+        Assert.Contains("FLRed-HS by blue laser", s.ChannelList.Select(Function(w) w.Description))
+        Assert.Equal("FLRed-HS by blue laser", s.getChannellistItemByType(ChannelTypesEnum.TotalFluorescence).Description)
+    End Sub
 End Class

@@ -22,8 +22,8 @@ Namespace CytoSettings
         Length
         Event_Length
         Curvature
-        ''' <summary>The total (red) fluorescence the statistics sum per set: the FL Red channel.</summary>
-        TotalFluorescence = FLRed
+        ''' <summary>The total (red) fluorescence the statistics sum per set: the FL Red channel (see SolraVikSetting.getChannellistItemByType).</summary>
+        TotalFluorescence
     End Enum
 
     ''' <summary>
