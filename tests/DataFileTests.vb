@@ -194,6 +194,8 @@ Public Class DataFileTests
         Dim again As New DataFileWrapper(path, False)
         Assert.Equal("changed", again.MeasurementSettings.UserRemarks)
         AssertSameParticles(particles, again.SplittedParticles)
+        dfw.ParticleReducer = 0 ' reads the particles again: the open wrapper reads the file it wrote
+        AssertSameParticles(particles, dfw.SplittedParticles)
     End Sub
 
     <Fact>
@@ -208,6 +210,25 @@ Public Class DataFileTests
         Dim copy = IO.Path.Combine(_dir, "copy.cyz")
         dfw.SaveToFile(copy)
         Assert.Equal(5, New DataFileWrapper(copy, False).SplittedParticles.Length)
+    End Sub
+
+    <Fact>
+    Public Sub NotesSavedAsTheNotepadDoesKeepEveryParticleAndTheOpenFileReadable()
+        Dim df = NewDataFile(Preset(), 5)
+        Dim particles = MakeParticles(df, 5)
+        Dim path = IO.Path.Combine(_dir, "notes.cyz")
+        SaveSegmented(path, df, particles)
+        Dim dfw As New DataFileWrapper(path, False) With {.ParticleReducer = 3}
+        Assert.Equal(3, dfw.SplittedParticles.Length)
+        ' As ctrlNotepad.saveCurrentDatafile: keep the file as <name>.original, then save the notes into <name>
+        File.Move(path, path & ".original")
+        dfw.MeasurementSettings.UserRemarks = "new notes"
+        dfw.SaveToFile(path)
+        Dim saved As New DataFileWrapper(path, False)
+        Assert.Equal("new notes", saved.MeasurementSettings.UserRemarks)
+        AssertSameParticles(particles, saved.SplittedParticles)
+        dfw.ParticleReducer = -1
+        AssertSameParticles(particles, dfw.SplittedParticles)
     End Sub
 
     <Fact>

@@ -218,6 +218,8 @@ Namespace Data
         Public Sub SaveToFile(path As String)
             ' All particles: read again from the source file when it is there (ParticleReducer
             ' may have left a subset in memory), else the ones held.
+            ' ctrlNotepad renames the file to <name>.original before it saves the notes into <name>.
+            If Not IO.File.Exists(_df.path) AndAlso IO.File.Exists(_df.path & ".original") Then _df.path &= ".original"
             Dim particles As IEnumerable(Of Particle) = SplittedParticles
             If _particleReducer > 0 AndAlso IO.File.Exists(_df.path) Then particles = DataFunctions.ReadParticles(Me, False)
             Dim tmpPath = path & ".saving"
@@ -237,10 +239,11 @@ Namespace Data
                 _df.Data = Nothing
                 _df.Images = Nothing
                 saver.WriteDataFileInfo(_df)
-                saver.FinalizeDataFile()
+                _df.dfi = saver.FinalizeDataFile()
             End Using
             If IO.File.Exists(path) Then IO.File.Delete(path)
             IO.File.Move(tmpPath, path)
+            _df.path = path ' the wrapper now reads the file it wrote
         End Sub
     End Class
 End Namespace
