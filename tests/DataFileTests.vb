@@ -56,13 +56,15 @@ Public Class DataFileTests
         Return res
     End Function
 
-    Friend Function SaveSegmented(path As String, df As DataFile, particles As List(Of Particle)) As SegmentedDataFileHeader
+    ''' <summary>The particles arrive secondsApart after each other, the first at MeasurementStart.</summary>
+    Friend Function SaveSegmented(path As String, df As DataFile, particles As List(Of Particle), Optional secondsApart As Double = 0) As SegmentedDataFileHeader
         Using saver As New SynchDataSegmentSaver(path)
             Dim parts As New BigDataProcessor(DataSegmentType.ParticleData, 2, saver)
             Dim images As New BigDataProcessor(DataSegmentType.IIFParticleData, 2, saver)
             For Each p In particles
-                parts.add(New RawParticle(p, p.ID, Nothing, p(_start)))
-                If p.hasImage Then images.add(New RawIIFParticle(p, Nothing, p(_start)))
+                Dim arrival = p(_start).AddSeconds(secondsApart * particles.IndexOf(p))
+                parts.add(New RawParticle(p, p.ID, Nothing, arrival))
+                If p.hasImage Then images.add(New RawIIFParticle(p, Nothing, arrival))
             Next
             parts.writeRemaindertoPBuf()
             images.writeRemaindertoPBuf()

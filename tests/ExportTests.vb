@@ -34,7 +34,7 @@ Public Class ExportTests
         Dim particles = _files.MakeParticles(df, 6)
         Dim file = Path.Combine(_dir, name & ".cyz")
         If segmented Then
-            _files.SaveSegmented(file, df, particles)
+            _files.SaveSegmented(file, df, particles, 0.5)
         Else
             df.MeasurementSettings.SegmentedDatafile = False
             df.Data = DataWrapperFunctions.createMultiPlexedData(particles, _cs)
@@ -151,6 +151,7 @@ Public Class ExportTests
 
         Dim reduced As New DataFileWrapper(OutFile("red_big.cyz"), False)
         Assert.Equal({103, 104, 105}, reduced.SplittedParticles.Select(Function(p) p.ID))
+        Assert.Equal(dfw.SplittedParticles.Skip(3).Select(Function(p) p.TimeOfArrivalRelative), reduced.SplittedParticles.Select(Function(p) p.TimeOfArrivalRelative))
         Assert.Equal(dfw.SplittedParticles(4).getMultiPlexedByteData(), reduced.SplittedParticles(1).getMultiPlexedByteData())
         Assert.True(reduced.rawDataFile.ReductionInfo.WasReduced)
         Assert.Equal(6, reduced.rawDataFile.ReductionInfo.OriginalNumber)

@@ -74,7 +74,14 @@ Namespace Data.Data
             End Set
         End Property
 
-        Public ActualAcquireStart As DateTime
+        ''' <summary>The start the arrival times of the particles count from (as the file is read: MeasurementStart).</summary>
+        <Browsable(False)>
+        Public ReadOnly Property ActualAcquireStart As DateTime
+            Get
+                Return MeasurementStart
+            End Get
+        End Property
+
         ''' <summary>Seconds after MeasurementStart.</summary>
         Public startFlushTime, startAcquireTime, endAcquireTime As Double
         ''' <summary>Particles that passed the trigger (all counted, also those not saved).</summary>
