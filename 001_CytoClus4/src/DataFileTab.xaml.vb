@@ -307,9 +307,8 @@ done:
         Dim maxY As Integer = -1
         Dim minY As Integer = -1
         Dim minY_X As Integer
-        ' Counts panes per column, treating a bare pane as 1. Only a column after the tallest one
-        ' seen so far can become minY_X. Counts [2,2,1] return 2, while [1,2] fall through to the
-        ' aspect test.
+        ' Counts panes per column, treating a bare pane as 1. The first least-filled column
+        ' becomes minY_X. Counts [2,2,1] return 2, and [1,2] return 0.
         For i = 0 To maxX - 1
             Dim yy As Integer
             If TypeOf _plotPanel.Children(i) Is LayoutAnchorablePaneGroup Then
@@ -320,9 +319,8 @@ done:
 
             If maxY < yy Then
                 maxY = yy
-                minY = maxY
             End If
-            If minY > yy Then
+            If minY < 0 OrElse minY > yy Then
                 minY = yy
                 minY_X = i
             End If
