@@ -154,14 +154,16 @@ Public MustInherit Class GateMover
     End Function
 
     Private Sub DrawGateOutline(grphcs As Graphics, gate As IGate)
-        Dim path As GraphicsPath = CreateGraphicsPath(gate)
-        grphcs.DrawPath(_outlinePen, path)
+        Using path As GraphicsPath = CreateGraphicsPath(gate)
+            grphcs.DrawPath(_outlinePen, path)
+        End Using
     End Sub
 
     Private Function TransformPointToScreen(p As PointF) As PointF
-        ' Infinite coordinates from open-ended gates are pinned to the control edges: negative
-        ' infinity goes to pixel 0, and positive infinity goes to Width - 1 or Height - 1. For
-        ' example, +infinity on X becomes pixel 399 on a 400 pixel wide control.
+        ' Infinite coordinates from open-ended gates are pinned to the control edges: on X,
+        ' negative infinity goes to pixel 0 and positive infinity to Width - 1; on Y, which grows
+        ' downward on screen, positive infinity goes to pixel 0 and negative infinity to
+        ' Height - 1. For example, +infinity on X becomes pixel 399 on a 400 pixel wide control.
         If [Single].IsInfinity(p.X) OrElse [Single].IsInfinity(p.Y) Then
             Dim x As Single = 0
             If [Single].IsNegativeInfinity(p.X) Then
@@ -173,9 +175,9 @@ Public MustInherit Class GateMover
             End If
             Dim y As Single = 0
             If [Single].IsNegativeInfinity(p.Y) Then
-                y = 0
-            ElseIf [Single].IsPositiveInfinity(p.Y) Then
                 y = _graph.Height - 1
+            ElseIf [Single].IsPositiveInfinity(p.Y) Then
+                y = 0
             Else
                 y = _graph.GraphPane.GeneralTransform(p, CoordType.AxisXYScale).Y
             End If
@@ -199,8 +201,9 @@ Public MustInherit Class GateMover
     End Function
 
     Private Sub DrawGateFill(grphcs As Graphics, gate As IGate)
-        Dim path As GraphicsPath = CreateGraphicsPath(gate)
-        grphcs.FillPath(_fillBrush, path)
+        Using path As GraphicsPath = CreateGraphicsPath(gate)
+            grphcs.FillPath(_fillBrush, path)
+        End Using
     End Sub
 
 
