@@ -84,22 +84,22 @@ Public Class IIFSideView
 
     '!!! THIS IS A LITTLE HACKISH: it depends on the thumbnailasked to be added in the correct order: start at the top and go left-to-right, top-to-bottom
     Public Sub UpdateParticleSelected(ByVal partId As Integer, ByVal src As UpdateOrigin)
-        ' visibleIndex counts the items before the match that are both InSet and Visible. It is
-        ' used as the row index in the list.
+        ' visibleIndex counts the items before the match that are InSet and shown by the filter
+        ' (Visible, or DisplayAllImages is on). It is used as the row index in the list.
         Dim visibleIndex As Integer = 0
         For i As Integer = 0 To _thumbProvider.Count - 1
             Dim item As ThumbnailItem = _thumbProvider(i)
             If CType(item.Particle, SolraVik.Data.ParticleHandling.Particle).ID = partId Then
-                ' A particle that is outside the set or not visible leaves the list selection
+                ' A particle that is outside the set or not shown leaves the list selection
                 ' unchanged.
-                If Not item.InSet OrElse Not item.Visible Then
+                If Not item.InSet OrElse Not (item.Visible OrElse _displayAllImages) Then
                     Exit For
                 End If
                 thumbnailList.SelectedIndex = visibleIndex
                 thumbnailList.ScrollIntoView(thumbnailList.SelectedItem)
                 Return
             End If
-            If item.InSet AndAlso item.Visible Then
+            If item.InSet AndAlso (item.Visible OrElse _displayAllImages) Then
                 visibleIndex += 1
             End If
         Next
@@ -362,9 +362,13 @@ Public Class IIFSideView
             If worker.CancellationPending Then Exit Sub
             ' The drawing progress starts from images.Count, where collecting left off.
             Dim overview As Image = GenerateOverviewImage(worker, nrSteps, images.Count, imageList, limitWidth, targetWidth)
-            If worker.CancellationPending Then Exit Sub
-            Dim filename As String = Path.Combine(destFolder, baseName & imageExt)
-            SaveOverviewImageToDisk(overview, filename, fileType)
+            Try
+                If worker.CancellationPending Then Exit Sub
+                Dim filename As String = Path.Combine(destFolder, baseName & imageExt)
+                SaveOverviewImageToDisk(overview, filename, fileType)
+            Finally
+                If overview IsNot Nothing Then overview.Dispose()
+            End Try
             worker.ReportProgress(100, "Done!")
         Catch ex As Exception
             _log.Error("GenerateOverviewImage", ex)
