@@ -348,7 +348,7 @@ Public Class ImageMDI
     ''' Returns Nothing when no codec matches the format's Guid.
     ''' </summary>
     Public Shared Function GetEncoder(format As ImageFormat) As ImageCodecInfo
-        Dim codecs As ImageCodecInfo() = ImageCodecInfo.GetImageDecoders()
+        Dim codecs As ImageCodecInfo() = ImageCodecInfo.GetImageEncoders()
 
         Dim codec As ImageCodecInfo
         For Each codec In codecs
@@ -546,11 +546,13 @@ Public Class ImageMDI
         ' against.
         If (ShowOriginal OrElse _workfile.Datafile.CytoSettings.iif.Background Is Nothing) Then
             Using ms As New MemoryStream
-                Dim img As System.Drawing.Image = _imagedParticle.Image
+                Dim raw As System.Drawing.Image = _imagedParticle.Image
+                Dim img As System.Drawing.Image = raw
                 If _imagedParticle.ImageHandling.Scalebar Then
                     img = CytoImage.AddScalebar(img, _workfile.Datafile.CytoSettings.iif.ImageScaleMuPerPixel)
                 End If
                 img.Save(ms, ImageFormat.Bmp)
+                If img IsNot raw Then img.Dispose()
                 ms.Position = 0
                 Dim bitmap As New BitmapImage
                 bitmap.BeginInit()
