@@ -31,13 +31,18 @@ Public Class PolygonGateBuilder
                     Graphicspathtemp.AddLine(CInt(Math.Floor(_previousPoint.X / _myGraph.Width * _bitmap.Width)),
                                              CInt(Math.Floor(_previousPoint.Y / _myGraph.Height * _bitmap.Height)), CInt(Math.Floor(loc.X / _myGraph.Width * _bitmap.Width)), CInt(Math.Floor(loc.Y / _myGraph.Height * _bitmap.Height)))
                     mygraphics.Clear(Drawing.Color.Transparent)
-                    mygraphics.DrawPath(New System.Drawing.Pen(_mySet.contrastingColor, ctrlDotPlotViewPort.LayoutSettings.GateLinewidth), Graphicspathtemp)
+                    Using gatePen As New System.Drawing.Pen(_mySet.contrastingColor, ctrlDotPlotViewPort.LayoutSettings.GateLinewidth)
+                        mygraphics.DrawPath(gatePen, Graphicspathtemp)
+                    End Using
+                    Graphicspathtemp.Dispose()
                 Else
                     _path.AddLine(CInt(Math.Floor(_previousPoint.X / _myGraph.Width * _bitmap.Width)),
                                   CInt(Math.Floor(_previousPoint.Y / _myGraph.Height * _bitmap.Height)), CInt(Math.Floor(loc.X / _myGraph.Width * _bitmap.Width)), CInt(Math.Floor(loc.Y / _myGraph.Height * _bitmap.Height)))
 
                     mygraphics.Clear(Drawing.Color.Transparent)
-                    mygraphics.DrawPath(New System.Drawing.Pen(_mySet.contrastingColor, ctrlDotPlotViewPort.LayoutSettings.GateLinewidth), _path)
+                    Using gatePen As New System.Drawing.Pen(_mySet.contrastingColor, ctrlDotPlotViewPort.LayoutSettings.GateLinewidth)
+                        mygraphics.DrawPath(gatePen, _path)
+                    End Using
                     Dim x As Single
                     Dim y As Single
                     ' Vertices are stored in axis units, so the gate does not depend on the zoom
