@@ -106,8 +106,8 @@ Public Class PulseGraphProps
             .XAxis.Title.Text = "Signal Length (μm)"
 
             .Margin.Bottom = 2
-            ' Receives the getter's centimetre figure, for example 6 with the default.
-            .BaseDimension = CSng(Basedimension)
+            ' Converts the getter's centimetre figure back to inches, for example 2.3622 with the default.
+            .BaseDimension = CSng(Basedimension / 2.54)
             ' Any curve that is not a LineItem makes this loop throw an InvalidCastException.
             For Each ci As LineItem In .CurveList
                 ci.Line.Width = Me.LineWidth
@@ -123,9 +123,9 @@ Public Class PulseGraphProps
                 propLabel.FontSpec.StringAlignment = Drawing.StringAlignment.Near
                 propLabel.FontSpec.Border.IsVisible = False
                 If Me.ShowLLabel Then
-                    ' Add does not check for an existing entry, so each call with the setting on
-                    ' appends the label again. Remove drops only one occurrence.
-                    .GraphObjList.Add(propLabel)
+                    ' The label is added only when it is not already in the list, so a single
+                    ' Remove takes it away again.
+                    If Not .GraphObjList.Contains(propLabel) Then .GraphObjList.Add(propLabel)
                 Else
                     .GraphObjList.Remove(propLabel)
                 End If
