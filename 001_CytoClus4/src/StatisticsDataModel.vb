@@ -60,6 +60,7 @@ Public Class StatisticsDataModel
             ' Each particle's value is the maximum of the total fluorescence channel. These values
             ' are summed per set.
             totalFLRedAxis = New SingleAxis(chw, ChannelData.ParameterSelector.p_Max, _wf.Datafile.CytoSettings)
+            _table.Rows.Clear()
             Try
                 AddSetsInfo(_wf.Sets, _table, _barData)
             Catch ex As Exception
