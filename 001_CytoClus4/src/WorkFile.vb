@@ -503,7 +503,7 @@ Public Class WorkFile
                     (partIndices IsNot Nothing AndAlso Not partIndices.Contains(_selectedParticle.Index)) Then
                 ' When the remembered particle is not in the selected set, the first particle
                 ' of that set is chosen instead, or Nothing for an empty set.
-                If partIndices.Count > 0 Then
+                If partIndices IsNot Nothing AndAlso partIndices.Count > 0 Then
                     _selectedParticle = _datafile.SplittedParticles(partIndices(0))
                 Else
                     _selectedParticle = Nothing
@@ -1433,8 +1433,10 @@ Public Class WorkFile
         ' Only the set with ListID 0 is kept. The list instance is replaced, so references to
         ' the old list no longer see changes: the 3D plots are handed the new one.
         Dim DefaultSet As CytoSet = _sets.FindSetById(0)
+        Dim exclusiveSets As Boolean = _sets.ExclusiveSets
 
         _sets = New SetsList
+        _sets.ExclusiveSets = exclusiveSets
         _sets.Add(DefaultSet)
 
         For Each Cytogram As DotMDIItem In _Cytograms
