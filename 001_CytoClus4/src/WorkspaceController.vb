@@ -80,11 +80,6 @@ Imports SolraVik.Serializing
         _sets = importWorkspace.Sets
         _cytogramDefs = importWorkspace.Dotplots
         _histogramDefs = importWorkspace.HistogramPlots
-        If (Not importWorkspace.PulsePlotIsOpen) Then
-            For Each wf In _workfiles
-                wf.importNoPulseViewerOpen()
-            Next
-        End If
 
         For Each localWorkfile As WorkFile In currentWorkspace._workfiles
             ' Each workfile is added as the result of a serialize/deserialize round trip, not
@@ -92,6 +87,11 @@ Imports SolraVik.Serializing
             Dim newWorkfile As WorkFile = Serializing.deserializeStream(Serializing.serializeToStream(localWorkfile))
             addWorkfile(newWorkfile)
         Next
+        If (Not importWorkspace.PulsePlotIsOpen) Then
+            For Each wf In _workfiles
+                wf.importNoPulseViewerOpen()
+            Next
+        End If
     End Sub
 
 
@@ -248,7 +248,7 @@ Imports SolraVik.Serializing
         If String.IsNullOrEmpty(LastSavedAs) Then
             dialog.InitialDirectory = Dirs.stdWorkspaceDirPath
         Else
-            dialog.InitialDirectory = LastSavedAs
+            dialog.InitialDirectory = System.IO.Path.GetDirectoryName(LastSavedAs)
         End If
         dialog.Filter = "CytoClus 4 workspace files (*.cmw)|*.cmw"
         ' The default name is Workspace_ plus the current date as yyyy-MM-dd.
@@ -266,11 +266,16 @@ Imports SolraVik.Serializing
 
     Public Sub SaveThisWorkspace()
         ' Changed is cleared before writing, so the saved file records an unchanged state. It
-        ' stays cleared even if Save throws. The autoresume copy is written even when there is
+        ' is set again if Save throws. The autoresume copy is written even when there is
         ' no LastSavedAs.
         Changed = False
         If Not String.IsNullOrEmpty(LastSavedAs) Then
-            Save(LastSavedAs)
+            Try
+                Save(LastSavedAs)
+            Catch
+                Changed = True
+                Throw
+            End Try
         End If
         SaveAutoResume()
     End Sub
