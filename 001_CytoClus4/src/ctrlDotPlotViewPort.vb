@@ -191,7 +191,7 @@ Partial Public Class ctrlDotPlotViewPort
                                                                        pointF = gp.GeneralTransform(point.X, point.Y, CoordType.AxisXYScale)
                                                                        If Math.Floor(pointF.X) >= 0 AndAlso Math.Floor(pointF.X) < dataCountTab.Length - 1 AndAlso
                                                                           Math.Floor(pointF.Y) >= 0 AndAlso Math.Floor(pointF.Y) < dataCountTab(0).Length - 1 Then 'In case user zooms in
-                                                                           dataCountTab(CInt(Math.Floor(pointF.X)))(CInt(Math.Floor(pointF.Y))) += 1
+                                                                           System.Threading.Interlocked.Increment(dataCountTab(CInt(Math.Floor(pointF.X)))(CInt(Math.Floor(pointF.Y))))
                                                                        End If
                                                                    End Sub)
 
@@ -241,12 +241,12 @@ Partial Public Class ctrlDotPlotViewPort
                 Next
             Next
 
-            ' The colour range maximum is the largest single-pixel count from dataCountTab, not
-            ' the largest box sum. rowMax has one slot more than there are columns. That slot
+            ' The colour range maximum is the largest box sum from htab, the same values that go
+            ' into ColorValue. rowMax has one slot more than there are columns. That slot
             ' stays 0 and cannot raise the maximum.
             Dim rowMax As ULong() = New ULong(dataCountTab.Length) {}
             For i1 = 0 To dataCountTab.Length - 1
-                rowMax(i1) = dataCountTab(i1).Max
+                rowMax(i1) = htab(i1).Max
             Next
 
             _densityRangeMax = rowMax.Max
@@ -275,6 +275,8 @@ Partial Public Class ctrlDotPlotViewPort
     Private _currentSelectionStatus As SelectionStatus = SelectionStatus.Inactive
     Private _zlists() As zlistCache = {}
     Private _workfile As WorkFile
+    Private Shared _zoomIcon As Icon
+    Private Shared _zoomCursor As Cursor
 
     '' Layout settings.
     Private Shared WithEvents _layoutSettings As New DotPlotProps
@@ -639,10 +641,15 @@ Partial Public Class ctrlDotPlotViewPort
     ''' </summary>
     ''' <remarks></remarks>
     Public Sub updateSetNames()
-        ' Assumes the i-th curve belongs to the i-th visible set.
-        Dim i As Integer = 0
+        ' Follows the order plot leaves: the selected set's curve first, then the other
+        ' visible sets in order.
+        Dim i As Integer = 1
         For Each selset As SolraVik.Data.Analysis.CytoSet In _workfile.Sets
-            If selset.Visible Then
+            If selset.ListID = _workfile.SelectedSet.ListID Then
+                If (dotPlotPane.GraphPane.CurveList.Count > 0) Then
+                    dotPlotPane.GraphPane.CurveList(0).Label.Text = selset.Name
+                End If
+            ElseIf selset.Visible Then
                 If (i < dotPlotPane.GraphPane.CurveList.Count) Then
                     dotPlotPane.GraphPane.CurveList(i).Label.Text = selset.Name
                 End If
@@ -670,9 +677,9 @@ Partial Public Class ctrlDotPlotViewPort
             curve.Symbol.Size = CSng(Math.Ceiling(_layoutSettings.DotSize * 1.2))
             ' The selected set gets dots 1.2 times larger, rounded up, and more opacity: alpha is
             ' DotTransp + 20 but at least 100. Example: DotSize 3 and DotTransp 50 give size 4 and
-            ' alpha 100; DotTransp 200 gives alpha 220. A DotTransp above 235 pushes alpha past
-            ' 255, which Color.FromArgb rejects.
-            curve.Symbol.Border.Color = Color.FromArgb(Math.Max(_layoutSettings.DotTransp + 20, 100), selset.colorOfSet)
+            ' alpha 100; DotTransp 200 gives alpha 220. Alpha is capped at 255, the most
+            ' Color.FromArgb accepts.
+            curve.Symbol.Border.Color = Color.FromArgb(Math.Min(255, Math.Max(_layoutSettings.DotTransp + 20, 100)), selset.colorOfSet)
             curve.Symbol.Fill.Color = curve.Symbol.Border.Color
             curve.Line.IsOptimizedDraw = True
 
@@ -874,7 +881,9 @@ Partial Public Class ctrlDotPlotViewPort
                 myPt.Location.X = mySelectedParticle.getDataForAxis(_xAxis)
                 myPt.Location.Y = mySelectedParticle.getDataForAxis(_yAxis)
                 dotPlotPane.GraphPane.GraphObjList.Add(myPt)
-                dotPlotPane.GraphPane.AxisChange(CreateGraphics)
+                Using g As Graphics = CreateGraphics()
+                    dotPlotPane.GraphPane.AxisChange(g)
+                End Using
 
             End If
         ElseIf Not myPt Is Nothing Then
@@ -1148,8 +1157,9 @@ Partial Public Class ctrlDotPlotViewPort
 
     Private Sub SaveImageAsHandler(ByVal sender As Object, ByVal e As EventArgs) Handles tsbSaveImage.Click
         Try
-            Dim ImageExportSettingsDialog As New dlgExportImages(dotPlotPane.GraphPane, _layoutSettings, "")
-            ImageExportSettingsDialog.ShowDialog()
+            Using ImageExportSettingsDialog As New dlgExportImages(dotPlotPane.GraphPane, _layoutSettings, "")
+                ImageExportSettingsDialog.ShowDialog()
+            End Using
         Catch ex As Exception
             MessageBox.Show(String.Format("An error occured while saving the image: '{0}'", ex.Message), "Image Save Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
@@ -1250,13 +1260,15 @@ Partial Public Class ctrlDotPlotViewPort
 #Region "Mouse events"
 
     Private Sub DrawGateOutline(grphcs As Graphics, gate As IGate, color As Color, lineWidth As Int32)
-        Dim path As GraphicsPath = CreateGraphicsPath(gate)
-        grphcs.DrawPath(New Pen(New SolidBrush(color), lineWidth), path)
+        Using path As GraphicsPath = CreateGraphicsPath(gate), brush As New SolidBrush(color), pen As New Pen(brush, lineWidth)
+            grphcs.DrawPath(pen, path)
+        End Using
     End Sub
 
     Private Sub DrawGateFill(grphcs As Graphics, gate As IGate, color As Color, alpha As Int32)
-        Dim path As GraphicsPath = CreateGraphicsPath(gate)
-        grphcs.FillPath(New SolidBrush(Color.FromArgb(alpha, color)), path)
+        Using path As GraphicsPath = CreateGraphicsPath(gate), brush As New SolidBrush(Color.FromArgb(alpha, color))
+            grphcs.FillPath(brush, path)
+        End Using
     End Sub
 
     ''' <summary>
@@ -1599,7 +1611,11 @@ Partial Public Class ctrlDotPlotViewPort
             FinishGateMoveOperation()
         End If
         _currentMouseMode = MousePointerMode.Zoom
-        dotPlotPane.CustomCursor = new Cursor(My.Resources.zoom_icon.Handle)
+        If _zoomCursor Is Nothing Then
+            _zoomIcon = My.Resources.zoom_icon
+            _zoomCursor = New Cursor(_zoomIcon.Handle)
+        End If
+        dotPlotPane.CustomCursor = _zoomCursor
 
         ZoomMode()
     End Sub
