@@ -167,7 +167,7 @@ Public Class ctrlHistogram
                 av += val
                 std += val ^ 2
                 If (val > max) Then
-                    max = val + Single.Epsilon
+                    max = NextUp(val)
                 End If
                 ' Only positive values can set the minimum, which keeps log10 of _rangeMin
                 ' defined. In min/max mode, zero and negative values then fall below the range. If
@@ -203,6 +203,7 @@ Public Class ctrlHistogram
             For i = 0 To _workfile.Sets.Count - 1
                 _histData.Add(calculateHistogramForSet(_workfile.Sets(i)))
             Next
+            setStatGrid()
             fitStatisticsPanel()
         End If
 
@@ -227,6 +228,15 @@ Public Class ctrlHistogram
 
         setStatGrid()
     End Sub
+
+    ' Returns the next representable Single above v.
+    Private Shared Function NextUp(ByVal v As Single) As Single
+        If Single.IsNaN(v) OrElse Single.IsPositiveInfinity(v) Then Return v
+        If v = 0 Then Return Single.Epsilon
+        Dim bits As Integer = BitConverter.ToInt32(BitConverter.GetBytes(v), 0)
+        bits += If(v > 0, 1, -1)
+        Return BitConverter.ToSingle(BitConverter.GetBytes(bits), 0)
+    End Function
 
     Public Sub setStatGrid()
         gridStatistics.Rows.Clear()
@@ -472,10 +482,11 @@ Public Class ctrlHistogram
     Private Sub SaveImageAsHandler(ByVal sender As Object, ByVal e As EventArgs) Handles tsbSaveImage.Click
         Try
             ' Create the dialog form
-            Dim dlg As New dlgExportImages(histGraph.GraphPane, _dotplotLayoutSettings, "")
+            Using dlg As New dlgExportImages(histGraph.GraphPane, _dotplotLayoutSettings, "")
 
-            ' Show the dialog
-            dlg.ShowDialog()
+                ' Show the dialog
+                dlg.ShowDialog()
+            End Using
         Catch ex As Exception
             MessageBox.Show(String.Format("An error occured while saving the image: '{0}'", ex.Message), "Image Save Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
@@ -597,8 +608,13 @@ Public Class ctrlHistogram
             histGraph.GraphPane.YAxis.Scale.Min = 0
 
             'this makes sure that the range is limited to the ranges calculated from 3 sigma or the minmax
-            histGraph.GraphPane.XAxis.Scale.Min = _rangeMin
-            histGraph.GraphPane.XAxis.Scale.Max = _rangeMax
+            If _definition.LogScale Then
+                histGraph.GraphPane.XAxis.Scale.Min = 10 ^ rangeMinLog
+                histGraph.GraphPane.XAxis.Scale.Max = 10 ^ rangeMaxLog
+            Else
+                histGraph.GraphPane.XAxis.Scale.Min = _rangeMin
+                histGraph.GraphPane.XAxis.Scale.Max = _rangeMax
+            End If
             histGraph.AxisChange()
             histGraph.Invalidate()
         End If
