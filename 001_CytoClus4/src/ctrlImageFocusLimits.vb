@@ -16,6 +16,9 @@ Public Class ctrlImageFocusLimits
             ' Setting the other box runs its handler, so one edit can raise the event twice. Min
             ' at 20 clamps max to 20, so min drops to 19.9.
             nudFocusRangeMax.Value = Math.Min(CDbl(nudFocusRangeMin.Value) + 0.1, CDbl(nudFocusRangeMax.Maximum))
+            If nudFocusRangeMin.Value >= nudFocusRangeMax.Value Then
+                nudFocusRangeMin.Value = Math.Max(CDbl(nudFocusRangeMax.Value) - 0.1, CDbl(nudFocusRangeMin.Minimum))
+            End If
         End If
         If Me.Enabled Then
             'If enabled true then raise an event
@@ -27,6 +30,9 @@ Public Class ctrlImageFocusLimits
         If nudFocusRangeMax.Value <= nudFocusRangeMin.Value Then
             ' Option Strict Off lets this Double assign to the Decimal Value.
             nudFocusRangeMin.Value = Math.Max(CDbl(nudFocusRangeMax.Value) - 0.1, CDbl(nudFocusRangeMin.Minimum))
+            If nudFocusRangeMax.Value <= nudFocusRangeMin.Value Then
+                nudFocusRangeMax.Value = Math.Min(CDbl(nudFocusRangeMin.Value) + 0.1, CDbl(nudFocusRangeMax.Maximum))
+            End If
         End If
         If Me.Enabled Then
             'If enabled true then raise an event
