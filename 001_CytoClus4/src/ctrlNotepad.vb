@@ -11,11 +11,12 @@ Public Class ctrlNotepad
     Private _disableEvents As Boolean
     Private _datafileModified As Boolean
     Private _datafileChanges As New fileChanges()
+    Private _commentPrefix As String = ""
 
     ''' <summary>
     ''' Events stay disabled while the box is filled, so loading text does not count as an edit or
-    ''' enable Save. The comment and remarks are shown together, but saving writes the whole box
-    ''' into UserRemarks.
+    ''' enable Save. The comment and remarks are shown together, but saving writes the box, less
+    ''' the leading comment, into UserRemarks.
     ''' </summary>
     Public Sub Initialize(ByRef datafile As Data.DataFileWrapper, ByVal filename As String)
         _disableEvents = True
@@ -27,6 +28,8 @@ Public Class ctrlNotepad
         If datafile.ReductionInfo.TextComment <> "" Then
             sb.AppendLine(datafile.ReductionInfo.TextComment)
         End If
+        RichTextBox.Text = sb.ToString
+        _commentPrefix = RichTextBox.Text
         If datafile.MeasurementSettings.UserRemarks <> "" Then
             sb.AppendLine(datafile.MeasurementSettings.UserRemarks)
         End If
@@ -54,8 +57,16 @@ Public Class ctrlNotepad
         End If
     End Sub
 
+    Private Function remarksText() As String
+        Dim text As String = RichTextBox.Text
+        If _commentPrefix <> "" AndAlso text.StartsWith(_commentPrefix, StringComparison.Ordinal) Then
+            Return text.Substring(_commentPrefix.Length)
+        End If
+        Return text
+    End Function
+
     Public Sub saveText()
-        _datafile.MeasurementSettings.UserRemarks = RichTextBox.Text
+        _datafile.MeasurementSettings.UserRemarks = remarksText()
         _textChanged = False
         cmdSave.Enabled = False
         ' This stays True until the next Initialize, even after later edits are saved.
@@ -116,7 +127,7 @@ Public Class ctrlNotepad
             ' A non-segmented file is reloaded from disk and only its remarks are replaced. A
             ' segmented file is saved from the wrapper in memory.
             df = LoadNonSegmentedDataFile(_filename)
-            df.MeasurementSettings.UserRemarks = RichTextBox.Text
+            df.MeasurementSettings.UserRemarks = remarksText()
         End If
 
         If _filename = newFilePath AndAlso IO.File.Exists(_filename) Then
@@ -124,8 +135,8 @@ Public Class ctrlNotepad
             'Create backup of datafile if not yet exist
             If IO.File.Exists(_filename & ".original") = False Then
                 Dim backupFilename = _filename & ".original"
-                ' RenameFile takes a bare file name, not a path.
-                My.Computer.FileSystem.RenameFile(_filename, IO.Path.GetFileName(_filename) & ".original")
+                ' The original stays in place until the new file is written.
+                My.Computer.FileSystem.CopyFile(_filename, backupFilename)
                 My.Computer.FileSystem.GetFileInfo(backupFilename).LastWriteTime = coDate
             End If
 
