@@ -313,15 +313,24 @@ Public Class ctrlSetsList
                 End If
             Next
 
-            If (numDuplicates > 0) Then
-                _wsc.addDuplicateSet(orgSetName & " (Copy " & numDuplicates & ")", CytoSetDefaultColors.getNextColor(), orgSetListId)
-            Else
-                _wsc.addDuplicateSet(orgSetName & " (Copy)", CytoSetDefaultColors.getNextColor(), orgSetListId)
-            End If
+            Dim newSetName As String = If(numDuplicates > 0, orgSetName & " (Copy " & numDuplicates & ")", orgSetName & " (Copy)")
+            ' Skip numbers whose name is already taken by another set.
+            While SetNameExists(newSetName)
+                numDuplicates += 1
+                newSetName = orgSetName & " (Copy " & numDuplicates & ")"
+            End While
+            _wsc.addDuplicateSet(newSetName, CytoSetDefaultColors.getNextColor(), orgSetListId)
 
             updateSets()
         End Using
     End Sub
+
+    Private Function SetNameExists(name As String) As Boolean
+        For iSet As Integer = 0 To _wsc.Sets.Count - 1
+            If String.Compare(_wsc.Sets(iSet).Name, name, True) = 0 Then Return True
+        Next
+        Return False
+    End Function
 
     Private Sub UpdateButtonStatus()
         tsbDeleteSet.Enabled = True
