@@ -91,7 +91,7 @@ Public Class ctrlStatistics
         ctrlStatGrid.Rows.Add(String.Format("Total red fluorescence of all: {0:0.#}", total))
 
 
-        ctrlStatGrid.Rows.Add(String.Format("Red fluorescence per ml: {0:0.##}", total / (_workfile.Datafile.analyzedVolume * 1000)))
+        ctrlStatGrid.Rows.Add(String.Format("Red fluorescence per ml: {0:0.##}", total * 1000 / _workfile.Datafile.analyzedVolume))
         ctrlStatGrid.Rows.Add("")
         ctrlStatGrid.Rows.Add("Measurement settings")
         ctrlStatGrid.Rows(ctrlStatGrid.Rows.Count - 1).DefaultCellStyle.ForeColor = Color.Teal
