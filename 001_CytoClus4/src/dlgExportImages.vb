@@ -121,9 +121,9 @@ Public Class dlgExportImages
             ' ImageIndex 1 is the linked icon and means the ratio is locked. The click handler
             ' toggles it between 0 and 1.
             If Not _AspectRatio = 0.0 And cmdKeepAspectRatio.ImageIndex = 1 Then 'Need to conserve aspect ratio
-                ' The derived width must lie within 2 to 30, or setting Value throws. Setting it
-                ' also runs numWidth_ValueChanged again.
-                numWidth.Value = _AspectRatio * numHeight.Value
+                ' The derived width is kept within the numeric's range, since setting Value outside
+                ' it throws. Setting it also runs numWidth_ValueChanged again.
+                numWidth.Value = Math.Max(numWidth.Minimum, Math.Min(numWidth.Maximum, CDec(_AspectRatio * numHeight.Value)))
             End If
             UpdatePreviewImage()
         End If
@@ -133,9 +133,9 @@ Public Class dlgExportImages
         If _eventsenabled Then
             btnCustom.Checked = True
             If Not _AspectRatio = 0.0 And cmdKeepAspectRatio.ImageIndex = 1 Then 'Need to conserve aspect ratio
-                ' The derived height must stay within 2 to 30 as well. Setting it runs
+                ' The derived height is kept within the numeric's range as well. Setting it runs
                 ' numHeight_ValueChanged again.
-                numHeight.Value = (1 / _AspectRatio) * numWidth.Value
+                numHeight.Value = Math.Max(numHeight.Minimum, Math.Min(numHeight.Maximum, CDec((1 / _AspectRatio) * numWidth.Value)))
             End If
             UpdatePreviewImage()
         End If
@@ -154,6 +154,7 @@ Public Class dlgExportImages
 
             ' Only the first pane gets the property grid settings at this point.
             _properties.ApplySettingsToGraphPane(_ListOfGraphPanes(0))
+            Dim oldPreview As Drawing.Image = imgPreview.Image
 
             If Not btnCustom.Checked Then
                 imgPreview.Image = _ListOfGraphPanes(0).GetImage()
@@ -164,6 +165,8 @@ Public Class dlgExportImages
             End If
             ' Sizing the box to the image lets the AutoScroll panel scroll over large previews.
             imgPreview.Size = imgPreview.Image.Size
+            If oldPreview IsNot Nothing Then oldPreview.Dispose()
+            g.Dispose()
         End If
     End Sub
 
@@ -251,6 +254,7 @@ Public Class dlgExportImages
                 End If
                 Continue Do
             Catch ex As Exception
+                MsgBox("The image could not be saved. Please check whether the specified file might be in use or the folder can be written.", vbExclamation, "Error")
                 Exit Do
             End Try
             Exit Do
@@ -328,6 +332,7 @@ Public Class dlgExportImages
                 Next
             End If
         Catch ex As Exception
+            MsgBox("Not all images could be saved. Please check the file names and whether the specified files might be in use.", vbExclamation, "Error")
         End Try
     End Sub
 
