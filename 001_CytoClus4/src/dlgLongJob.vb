@@ -60,10 +60,17 @@ Public Class dlgLongJob
     End Sub
 
     Private Sub jobWorker_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles jobWorker.RunWorkerCompleted
-        ' This runs after normal end, cancel or an exception alike, and shows the same text each
-        ' time.
-        Me.lblMessage.Text = "Finished."
+        ' This runs after normal end, cancel or an exception alike, and shows which one it was.
+        If e.Error IsNot Nothing Then
+            Me.lblMessage.Text = "Failed: " & e.Error.Message
+            tbLog.AppendText(e.Error.ToString() & Environment.NewLine)
+        ElseIf e.Cancelled Then
+            Me.lblMessage.Text = "Cancelled."
+        Else
+            Me.lblMessage.Text = "Finished."
+        End If
         If _whenFinished = WhenFinished.AutoClose Then
+            If e.Error IsNot Nothing Then Me.DialogResult = DialogResult.Abort
             Me.Close()
         Else
             Me.btnOK.Enabled = True
