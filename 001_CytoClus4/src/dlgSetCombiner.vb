@@ -159,8 +159,8 @@ Public Class dlgSetCombiner
     Private _checkedRB As RadioButton
     Private Sub updatePreview()
 
-        ' No result is built until both sides hold at least one set; otherwise the previous
-        ' _newSet, the enabled controls and the OK button stay as they were.
+        ' No result is built until both sides hold at least one set; otherwise the result
+        ' controls and the OK button are disabled.
         If _setsCollection1.Count > 0 AndAlso _setsCollection2.Count > 0 Then
             ' Combine the two sets in preview:
 
@@ -218,6 +218,12 @@ Public Class dlgSetCombiner
             ' Enable 'OK'-button:
             OK_Button.Enabled = True
 
+        Else
+            Dim control As Control
+            For Each control In grpResult.Controls
+                control.Enabled = False
+            Next
+            OK_Button.Enabled = False
         End If
 
     End Sub
