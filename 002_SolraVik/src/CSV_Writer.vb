@@ -25,11 +25,11 @@ Public Class CSV_Writer
     ' Append mode applies only if the file already exists; otherwise it is a new file and
     ' WriteHeaders writes the header line.
     Me._appendToFile = append AndAlso System.IO.File.Exists(filename)
-    writer = New System.IO.StreamWriter(filename, Me._appendToFile)
     Me._decimalSeparator = decimalSeperator
     Me._valueSeparator = valueSeperator
 
     Init()
+    writer = New System.IO.StreamWriter(filename, Me._appendToFile)
   End Sub
 
 #If True Then
