@@ -32,6 +32,7 @@ Namespace Calibration
             _channelMaxFactors = channelMaxFactors
             _TOFFactor = TOFFactor
             _calibrationDate = Now()
+            _datafile = d
             _selectionSet = selectionSet
         End Sub
 
