@@ -48,12 +48,12 @@ Namespace Concentration
         ''' <returns>A HWConcentration</returns>
         ''' <remarks></remarks>
         Public Function Interpolate(hw As HWConcentration) As HWConcentration
-            If Me.count < hw.count Then
+            If Me.count <= hw.count Then
                 Return (hw + Me) / 2
             Else
                 Dim r As HWConcentration = (New HWConcentration(hw.count + 65536, hw.counter_sec + 65536, hw.TimeDifference) + Me) / 2
-                r.count -= 65536
-                r.counter_sec -= 65536
+                r.count = r.count Mod 65536
+                r.counter_sec -= 32768
                 Return r
             End If
         End Function
