@@ -499,7 +499,7 @@ Partial Public Module Machines
             ' duration: 50 of 60 seconds and 90 of 150 seconds.
             .MultiSampler = New NewMultiSamplerSettings(
                 portCount:=2,
-                selectedPort:=3,
+                selectedPort:=0,
                 isUpwardsLooking:=True,
                 internalPortInfo:=New List(Of InternalMultiSamplerSettingsPortInfo)(New InternalMultiSamplerSettingsPortInfo() _
                                                                                     {
