@@ -44,8 +44,8 @@ Namespace Data.Analysis
                 'Is there an extension?
                 '-----------------------------
                 Dim f As New IO.FileInfo(fileName)
-                ' The comparison is exact, so ".XML" or ".Xml" is rejected.
-                If f.Extension = ".xml" Then
+                ' The comparison ignores case, so ".XML" or ".Xml" is accepted.
+                If String.Equals(f.Extension, ".xml", StringComparison.OrdinalIgnoreCase) Then
 
                     _log.DebugFormat("Opening workspace from {0}", fileName)
 
@@ -356,6 +356,7 @@ Namespace Data.Analysis
                     Dim fwsr As ChannelWrapper = _datafile.CytoSettings.getChannellistItemByType(ChannelTypesEnum.FWSR)
 
                     If Object.Equals(fwsl, Nothing) OrElse Object.Equals(fwsr, Nothing) Then
+                        _datafile.CytoSettings.setChannelVisualisationMode(tmpChannelMode)
                         Throw New SolraVikDoesNotHaveThisChannelException("You're trying to build an alignment plot for a non-curvature machine!")
                     End If
 
