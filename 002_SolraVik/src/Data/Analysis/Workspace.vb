@@ -37,6 +37,7 @@ Namespace Data.Analysis
             Me.New(datafile)
             Me.Version = other.Version
             Me.Sets = other.Sets
+            Me.HistogramPlots = other.HistogramPlots
             Me.Dotplots = other.Dotplots
             Me.PulsePlotIsOpen = other.PulsePlotIsOpen
             Me.MarkedParts = other.MarkedParts
@@ -57,6 +58,8 @@ Namespace Data.Analysis
                 workspace = cc3Reader.Workspace
             ElseIf info.Extension = ".cws" Or info.Name.StartsWith("autoresume") And info.Extension = "" Then
                 workspace = CType(loadFromFile(filename), Workspace)
+            Else
+                Throw New Exception("Unsupported workspace file type: " & info.Name)
             End If
 
             ' update workspace to this datafile
