@@ -202,12 +202,16 @@ Namespace Data.DataBase
                 End Try
             End If
 
-            ' If listing fails, the watchers stay off and no error reaches the caller.
+            ' If listing fails, the error is logged and the watchers are still turned on.
             Try
                 GenerateFileListAndMapping()
+            Catch ex As Exception
+                _log.Error(String.Format("Listing folder '{0}' failed", _folder), ex)
+            End Try
+            Try
                 EnableWatcherEvents()
             Catch ex As Exception
-
+                _log.Error(String.Format("Watching folder '{0}' failed", _folder), ex)
             End Try
         End Sub
 
@@ -252,13 +256,14 @@ Namespace Data.DataBase
         Private Sub ClassifyFiles(newFiles As List(Of String), deletedFiles As List(Of String), existingFiles As List(Of String))
             ' Find all files on disk and all files in ID/file name map.  Sort both.
             Dim filesOnDisk(-1) As String
-            ' If listing fails, filesOnDisk stays empty, so every tracked file is classed as
-            ' deleted.
+            ' If listing fails, nothing is classified and the lists stay empty.
             Try
                 filesOnDisk =
                     Directory.GetFiles(_folder, "*.cyz").Select(Function(fullPath) Path.GetFileName(fullPath)).ToArray()
             Catch ex As Exception
                 ' Sometimes, we occasionally still get invalid name exceptions when specifying an empty array to GetFiles()
+                _log.Warn(String.Format("Listing folder '{0}' failed", _folder), ex)
+                Return
             End Try
             ' Array.Sort here and CompareTo in the merge below both use the current culture's
             ' string order. The merge only works if both lists share one order.
