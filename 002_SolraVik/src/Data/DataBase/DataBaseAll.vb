@@ -72,10 +72,15 @@ Namespace Data.DataBase
                 _stopScanner = True
                 _cmdAvailable.Set()
                 If disposing Then
-                    For Each dbMan In _dbDict.Values
-                        dbMan.Dispose()
-                    Next
-                    _dbDict.Clear()
+                    If Thread.CurrentThread IsNot _scannerThread Then
+                        _scannerThread.Join()
+                    End If
+                    SyncLock _dbDict
+                        For Each dbMan In _dbDict.Values
+                            dbMan.Dispose()
+                        Next
+                        _dbDict.Clear()
+                    End SyncLock
                 End If
                 
             End If
@@ -191,10 +196,12 @@ Namespace Data.DataBase
                 End While
                 
                 While iNew < newFolders.Length
-                    Dim dirMan = New CyzDirManager(newFolders(iNew), "cyzDB.db", _client, Me)
-                    _dbDict(newFolders(iNew)) = dirMan
-                    _cmdQueue.Enqueue( New ScanCommand( ScanCommand_t.InitFolder, dirMan) )
-                    foldersCheck.Add( New ScanCommand( ScanCommand_t.FolderChanged, dirMan ) )
+                    If Not _dbDict.ContainsKey(newFolders(iNew)) Then
+                        Dim dirMan = New CyzDirManager(newFolders(iNew), "cyzDB.db", _client, Me)
+                        _dbDict(newFolders(iNew)) = dirMan
+                        _cmdQueue.Enqueue( New ScanCommand( ScanCommand_t.InitFolder, dirMan) )
+                        foldersCheck.Add( New ScanCommand( ScanCommand_t.FolderChanged, dirMan ) )
+                    End If
                     iNew += 1
                 End While
                                 
@@ -434,7 +441,10 @@ Namespace Data.DataBase
                         SyncLock _dbDict
                             ' Removed under the lock because UpdateSourceFolders and SourceFolders
                             ' read the dictionary from other threads.
-                            _dbDict.Remove(cmd.DirMan.Folder)
+                            Dim current As CyzDirManager = Nothing
+                            If _dbDict.TryGetValue(cmd.DirMan.Folder, current) AndAlso ReferenceEquals(current, cmd.DirMan) Then
+                                _dbDict.Remove(cmd.DirMan.Folder)
+                            End If
                         End SyncLock
                         cmd.DirMan.FolderGone()
                         cmd.DirMan.Dispose()
