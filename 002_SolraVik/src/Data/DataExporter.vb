@@ -387,9 +387,8 @@ Public Class DataExporter
         'Create empty table (parameters x channels)
         Dim listmodeTable(ParticleHandling.Channel.ChannelData.ParameterNames.Length - 1, cs.ChannelList.Count - 1) As Boolean
 
-        ' Unlike the overload that takes channel and parameter arrays, a null or empty selection
-        ' here leaves every cell False, the default for a Boolean array, so nothing is marked for
-        ' export.
+        ' Like the overload that takes channel and parameter arrays, a null or empty selection
+        ' here marks every cell for export.
         If expSettings.SelectedListmodeChannels IsNot Nothing AndAlso expSettings.SelectedListmodeChannels.Count > 0 AndAlso
              expSettings.SelectedListmodeParameters IsNot Nothing AndAlso expSettings.SelectedListmodeParameters.Count > 0 Then
 
@@ -401,6 +400,13 @@ Public Class DataExporter
                     Else
                         listmodeTable(paramID, channelID) = False
                     End If
+                Next
+            Next
+        Else
+            'Export all values
+            For paramID As Integer = 0 To ParticleHandling.Channel.ChannelData.ParameterNames.Length - 1
+                For channelID As Integer = 0 To cs.ChannelList.Count - 1
+                    listmodeTable(paramID, channelID) = True
                 Next
             Next
         End If
