@@ -17,6 +17,7 @@ Namespace Data
   End Sub
 
   Public Function export(cancelToken As CancellationToken, SelectedFiles As List(Of String), Sets As SetsList) As ExportErrorReport
+   Interlocked.Exchange(completedTasksCounter, 0)
    nFilesInQue = SelectedFiles.Count
    Dim errReport = New ExportErrorReport()
 
