@@ -20,6 +20,7 @@ Public Class QueuedDataExporter
     Private _numberOfFilesCompleted As Integer
     Private _cancellation As CancellationTokenSource
     Private _isFinished As Boolean
+    Private ReadOnly _finishLock As New Object()
     Private ReadOnly _exportSettings As MeasurementSettings.ExportSettings
     Private ReadOnly _maxPar As Integer = 0
 
@@ -52,14 +53,16 @@ Public Class QueuedDataExporter
 
 
     Public Sub FinishExport()
-        If _isFinished Then
-            Return
-        End If
-        If _meansExporter IsNot Nothing Then
-            _meansExporter.Close()
-        End If
-        _cancellation.Dispose()
-        _isFinished = True
+        SyncLock _finishLock
+            If _isFinished Then
+                Return
+            End If
+            If _meansExporter IsNot Nothing Then
+                _meansExporter.Close()
+            End If
+            _cancellation.Dispose()
+            _isFinished = True
+        End SyncLock
     End Sub
 
     Public Sub Export(dfw As DataFileWrapper, sets As SetsList)
