@@ -73,8 +73,13 @@ Public MustInherit Class BaseDataSegmentSaver
 			File.Delete(_tmpname)
 			Return Nothing
 		End If
+		Dim headerStream As New MemoryStream()
+		_formatter.Serialize(headerStream, _header)
+		If headerStream.Length > 65535 Then
+			Throw New Exception("Header does not fit in the room reserved for it!")
+		End If
 		_fs.Seek(0, SeekOrigin.Begin)
-		_formatter.Serialize(_fs, _header)
+		headerStream.WriteTo(_fs)
 		_fs.Flush()
 		_fs.Dispose()
 		File.Move(_tmpname, _filename)
