@@ -130,6 +130,7 @@ Public Class DBFolder
 
     Public Property FolderPath As String
         Set(ByVal value As String)
+            _folderName = Nothing
             Dim dir As New DirectoryInfo(value)
             ' A trailing separator is stripped only from non-root paths, so "C:\data\" becomes
             ' "C:\data" while "C:\" keeps its separator.
