@@ -12,6 +12,10 @@ Public Class DBFolderEntryControl
         LabelNSubFolders.Text = _folder.nSubFolders
         CheckBoxIncludeSubFolders.Checked = _folder.IncludeSubFolders
         CheckBoxEnableFolder.Checked = Not _folder.DisableFolder
+        LabelName.Enabled = CheckBoxEnableFolder.Checked
+        LabelNSubFolders.Enabled = CheckBoxEnableFolder.Checked
+        Label1.Enabled = CheckBoxEnableFolder.Checked
+        CheckBoxIncludeSubFolders.Enabled = CheckBoxEnableFolder.Checked
 
         ' A negative nFiles means counting has not finished, so a placeholder is shown. Zero and
         ' above are shown as the count.
