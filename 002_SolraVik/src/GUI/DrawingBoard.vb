@@ -138,13 +138,16 @@ Public Class DrawingBoard
             If m_OriginalImage Is Nothing Then Return
             ' Maps each colour channel c to 1 - c and keeps alpha. Example: a red value of 51
             ' becomes 204.
-            Dim cm As ColorMatrix = New ColorMatrix(New Single()() {New Single() {-1, 0, 0, 0, 0}, New Single() {0, -1, 0, 0, 0}, New Single() {0, 0, -1, 0, 0}, New Single() {0, 0, 0, 1, 0}, New Single() {1, 1, 1, 1, 1}})
+            Dim cm As ColorMatrix = New ColorMatrix(New Single()() {New Single() {-1, 0, 0, 0, 0}, New Single() {0, -1, 0, 0, 0}, New Single() {0, 0, -1, 0, 0}, New Single() {0, 0, 0, 1, 0}, New Single() {1, 1, 1, 0, 1}})
             Dim ia As ImageAttributes = New ImageAttributes
             ia.SetColorMatrix(cm)
             ' GDI+ cannot create a Graphics for indexed pixel formats, so such images throw here.
             Dim g As Graphics = Graphics.FromImage(m_OriginalImage)
+            g.CompositingMode = CompositingMode.SourceCopy
             Dim rc As Rectangle = New Rectangle(0, 0, m_OriginalImage.Width, m_OriginalImage.Height)
             g.DrawImage(m_OriginalImage, rc, 0, 0, m_OriginalImage.Width, m_OriginalImage.Height, GraphicsUnit.Pixel, ia)
+            g.Dispose()
+            ia.Dispose()
             Invalidate
         Catch ex As Exception
             Throw
@@ -309,6 +312,9 @@ Public Class DrawingBoard
                              ColorAdjustType.Bitmap)
                 g.DrawImage(bm, New Rectangle(0, 0, DestRect.Width,
                             DestRect.Height), 0, 0, DestRect.Width, DestRect.Height, GraphicsUnit.Pixel, ia)
+                ia.Dispose()
+                gr.Dispose()
+                bm.Dispose()
             End If
             ' Ctrl gives a temporary selection rectangle in any pointer mode.
             If myPointerMode = pointerMode.selectionMode OrElse My.Computer.Keyboard.CtrlKeyDown Then
@@ -536,6 +542,7 @@ Public Class DrawingBoard
 
     Public Sub DrawMeasuringTape(g As Graphics,p1 As Point,p2 As Point,color as Color)
         g.SmoothingMode = SmoothingMode.HighQuality
+        m_Measure_Pen.Dispose()
         m_Measure_Pen = New Pen(color, 1)
         g.DrawEllipse(m_Measure_Pen, p1.X - 3, p1.Y - 3, 6, 6)
         g.DrawLine(m_Measure_Pen, p1.X, p1.Y, p2.X, p2.Y)
