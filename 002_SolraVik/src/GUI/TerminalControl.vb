@@ -112,12 +112,14 @@ Public Class TerminalControl
     End Sub
 
     ''' <summary>
-    ''' Only newTerminalTextMessage is detached; ClearTerminal handlers remain.
+    ''' Detaches the newTerminalTextMessage and ClearTerminal handlers.
     ''' </summary>
     Public Sub Close()
+        If Equals(Nothing, _TextGeneratingObjects) Then Return
         For Each txtMessager As TerminalTextMessenger In _TextGeneratingObjects
             Try
                 RemoveHandler txtMessager.newTerminalTextMessage, AddressOf AppendText
+                RemoveHandler txtMessager.ClearTerminal, AddressOf Clear
             Catch ex As Exception
             End Try
         Next
