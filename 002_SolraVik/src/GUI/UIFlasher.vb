@@ -10,6 +10,7 @@ Public Class UIFlasher
 
         Me.ob = ob
         oricol = ob.backcolor
+        bw.WorkerReportsProgress = True
         bw.RunWorkerAsync()
 
     End Sub
@@ -18,15 +19,26 @@ Public Class UIFlasher
         ' one pass does not stop the rest.
         For i As Integer = 0 To 3
             Try
-                ob.backcolor = Color.Orange
+                bw.ReportProgress(1)
                 System.Threading.Thread.Sleep(100)
-                ob.backcolor = oricol
+                bw.ReportProgress(0)
                 System.Threading.Thread.Sleep(100)
             Catch ex As Exception
 
             End Try
 
         Next i
+    End Sub
+    Private Sub bw_ProgressChanged(ByVal sender As Object, ByVal e As System.ComponentModel.ProgressChangedEventArgs) Handles bw.ProgressChanged
+        Try
+            If e.ProgressPercentage = 1 Then
+                ob.backcolor = Color.Orange
+            Else
+                ob.backcolor = oricol
+            End If
+        Catch ex As Exception
+
+        End Try
     End Sub
 End Class
 End Namespace
