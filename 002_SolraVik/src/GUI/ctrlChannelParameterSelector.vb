@@ -122,6 +122,7 @@ Public Class ctrlChannelParameterSelector
         lstImages.Images.Add(My.Resources.Minimum)      ' 13     'min
         lstImages.Images.Add(My.Resources.CovSWS)       ' 14     'covariance
         _ctrlParameterListBox.SmallImageList = lstImages
+        AddHandler _ctrlParameterListBox.Disposed, Sub(s, e) lstImages.Dispose()
 
         Dim imageCount As Integer = 0
         ' Add channels for listbox parameters
