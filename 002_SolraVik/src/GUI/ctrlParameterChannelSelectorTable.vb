@@ -45,9 +45,9 @@ Public Class ctrlParameterChannelSelectorTable
     Private Sub loadTable(ByVal channels As List(Of CytoSettings.ChannelWrapper))
         Dim numParams As Integer = Data.ParticleHandling.Channel.ChannelData.ParameterNames.Length
 
-        ' Preserve can only resize the last dimension, so a later call with a different channel
-        ' count throws. On the first call the new array is all False, so every box starts clear.
-        ReDim Preserve selected(channels.Count - 1, numParams - 1)
+        ' The array is rebuilt on every call to match the channel count. The new array is all
+        ' False, so every box starts clear.
+        ReDim selected(channels.Count - 1, numParams - 1)
 
         Me.SuspendLayout()
         With Me.tableParameterChannels
