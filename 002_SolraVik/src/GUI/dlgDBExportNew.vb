@@ -490,7 +490,7 @@ Public Class dlgDBExportNew
 
         ' use default if nothing was set (or current file is invalid)
         Dim MyDocDir As String = System.Environment.GetFolderPath(Environment.SpecialFolder.Personal)
-        Dim MySytoSenseSettingDir As String = "documentsFolder\\My SytoSense\\Settings"
+        Dim MySytoSenseSettingDir As String = System.IO.Path.Combine(MyDocDir, "My SytoSense", "Settings")
         ' Falls back to the personal documents folder when MySytoSenseSettingDir does not exist.
         If System.IO.Directory.Exists(MySytoSenseSettingDir) Then
             SettingsFileDirectory = MySytoSenseSettingDir
@@ -541,16 +541,28 @@ Public Class dlgDBExportNew
             _settingsFile = dlgOpen.FileName
             Me.tbSettingsfile.Text = _settingsFile
 
-            ' FileMode.Open throws when the file does not exist, and nothing here catches it.
-            Using stream = New System.IO.FileStream(_settingsFile, IO.FileMode.Open)
-                _exportSettings = ExportSettings.XmlDeSerialize(stream)
-            End Using
-            ' Separators from the loaded file replace the ones given to the constructor.
-            _valueSeperator = _exportSettings.delimiter
-            _decimalSeperator = _exportSettings.DecimalSeparator
+            Dim previousSettings As ExportSettings = _exportSettings
+            Dim previousValueSeperator As String = _valueSeperator
+            Dim previousDecimalSeperator As String = _decimalSeperator
+            Try
+                ' FileMode.Open throws when the file does not exist.
+                Using stream = New System.IO.FileStream(_settingsFile, IO.FileMode.Open)
+                    _exportSettings = ExportSettings.XmlDeSerialize(stream)
+                End Using
+                ' Separators from the loaded file replace the ones given to the constructor.
+                _valueSeperator = _exportSettings.delimiter
+                _decimalSeperator = _exportSettings.DecimalSeparator
 
-            ' Set as current settings
-            SetSettings()
+                ' Set as current settings
+                SetSettings()
+            Catch ex As Exception
+                _exportSettings = previousSettings
+                _valueSeperator = previousValueSeperator
+                _decimalSeperator = previousDecimalSeperator
+                SetSettings()
+                MessageBox.Show("The settings file could not be loaded: " & ex.Message, "Load settings",
+                                MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End Try
         End If
     End Sub
 #End Region
