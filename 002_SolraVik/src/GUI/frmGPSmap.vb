@@ -21,6 +21,17 @@ Public Class frmGPSmap
     Private _zoomlevel As Integer = 13
     Private _startTime As DateTime
 
+    Private Declare Auto Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
+
+    Private Shared Function iconFromBitmap(ByVal bmp As System.Drawing.Bitmap) As System.Drawing.Icon
+        Dim hIcon As IntPtr = bmp.GetHicon()
+        Try
+            Return CType(System.Drawing.Icon.FromHandle(hIcon).Clone(), System.Drawing.Icon)
+        Finally
+            If Environment.OSVersion.Platform = PlatformID.Win32NT Then DestroyIcon(hIcon)
+        End Try
+    End Function
+
     ''' <summary>
     ''' Create a map with the coordinates of a measurement shown
     ''' </summary>
@@ -28,7 +39,7 @@ Public Class frmGPSmap
     ''' <remarks></remarks>
     Public Sub New(ByVal latLonList As List(Of PointF))
         InitializeComponent()
-        Icon = Icon.FromHandle(My.Resources.geolocation.GetHicon)
+        Icon = iconFromBitmap(My.Resources.geolocation)
         ' This constructor builds only the map, so the label keeps its designer text.
         Me._pointList = latLonList
         buildMap()
@@ -90,7 +101,7 @@ Public Class frmGPSmap
     ''' <remarks></remarks>
     Public Sub New(ByRef datafile As SolraVik.Data.DataFileWrapper)
         InitializeComponent()
-        Icon = Icon.FromHandle(My.Resources.geolocation.GetHicon)
+        Icon = iconFromBitmap(My.Resources.geolocation)
         init(datafile)
     End Sub
 
@@ -105,6 +116,8 @@ Public Class frmGPSmap
 
         _pointList.Clear()
         _zoomlevel = 13
+        ReDim _startString(3)
+        _startTime = Nothing
         'build the string for the web browser
 
         If datafile.CytoSettings.enableGPS Then
