@@ -74,6 +74,11 @@ Public Class GenerateOverviewImage
     End If
     Dim fn = IO.Path.Combine(_pathName, _outputFilename & UImage.ExtensionForType(_imgType))
     SaveOverviewImageToDisk(overviewImage, fn, New ImageFormat(_imgType))
+    overviewImage.Dispose()
+    For Each im In _images
+      im.Dispose()
+    Next
+    _images.Clear()
   End Sub
 #End Region
 #End If
