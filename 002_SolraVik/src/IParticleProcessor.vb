@@ -74,8 +74,9 @@ Public Class IIFProcessor
                     Try
                         ' A fresh copy of the settings' background is taken on every attempt, so
                         ' each try saves from a new bitmap.
-                        Dim bgClone As Drawing.Bitmap = img.Clone(New Drawing.Rectangle(0, 0, img.Width, img.Height), img.PixelFormat)
-                        SaveImage(bgClone, -1, "Background")
+                        Using bgClone As Drawing.Bitmap = img.Clone(New Drawing.Rectangle(0, 0, img.Width, img.Height), img.PixelFormat)
+                            SaveImage(bgClone, -1, "Background")
+                        End Using
 
                         success = True
                     Catch ex As Exception
@@ -89,6 +90,10 @@ Public Class IIFProcessor
                 If Not success Then
                     ' Failing here stops construction, so no particles are exported without the
                     ' requested background.
+                    If zipStream IsNot Nothing Then
+                        zipStream.Close()
+                        zipStream = Nothing
+                    End If
                     Throw New Exception("Could not export background image!")
                 End If
             End If
@@ -731,18 +736,21 @@ Public Class WriteSegmentedCyzFile
     Public Sub FinishImpl()
         ' The remainders that haven't yet filled a batch must be handed to the saver before it
         ' flushes to disk. The particle counters read below are only complete after this.
-        _imgPartProcessor.writeRemaindertoPBuf()
-        _partProcessor.writeRemaindertoPBuf()
-        _segmentSaver.FlushSegmentsToDisk()
+        Try
+            _imgPartProcessor.writeRemaindertoPBuf()
+            _partProcessor.writeRemaindertoPBuf()
+            _segmentSaver.FlushSegmentsToDisk()
 
-        ' A second wrapper is built from the original path, and the reduction edits are made on
-        ' that object rather than on _origDfw.
-        Dim dfw = New Data.DataFileWrapper(_origDfw.rawDataFile.path, False)
-        Dim df As Data.Data.DataFile = dfw.rawDataFile
-        UpdateMetaDataForReduction(df, _origDfw.rawDataFile.path, _setName, _partProcessor.ParticleCounter, _imgPartProcessor.ParticleCounter)
-        _segmentSaver.WriteDataFileInfo(df)
-        _segmentSaver.FinalizeDataFile()
-        _segmentSaver.Dispose()
+            ' A second wrapper is built from the original path, and the reduction edits are made on
+            ' that object rather than on _origDfw.
+            Dim dfw = New Data.DataFileWrapper(_origDfw.rawDataFile.path, False)
+            Dim df As Data.Data.DataFile = dfw.rawDataFile
+            UpdateMetaDataForReduction(df, _origDfw.rawDataFile.path, _setName, _partProcessor.ParticleCounter, _imgPartProcessor.ParticleCounter)
+            _segmentSaver.WriteDataFileInfo(df)
+            _segmentSaver.FinalizeDataFile()
+        Finally
+            _segmentSaver.Dispose()
+        End Try
     End Sub
 
     Private Sub UpdateMetaDataForReduction(ByRef df As Data.Data.DataFile, origFilename As String, setName As String, newTotalParticles As Long, newTotalImages As Long)
