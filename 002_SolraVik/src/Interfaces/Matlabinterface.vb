@@ -21,6 +21,7 @@ Public Class MatlabInterface
         DataFileWrapper = New Data.DataFileWrapper(DataFile, False)
     End Sub
     Sub Clear() 'Clear ALL
+        RemoveHandler AppDomain.CurrentDomain.AssemblyResolve, AddressOf CurrentDomain_AssemblyResolve
         DataFile = Nothing
         DataFileWrapper = Nothing
         GC.Collect()
@@ -180,7 +181,7 @@ Public Class MatlabInterface
         Marshal.Copy(bmpData.Scan0, byteValues, 0, intByteCount)
 
         'Adjust the ByteCount to get the number of bytes for each pixel (RGB).
-        Dim intByteCount2 As Integer = bmpData.Stride / objBitmap.Width
+        Dim intByteCount2 As Integer = System.Drawing.Image.GetPixelFormatSize(objBitmap.PixelFormat) \ 8
 
         Dim RGBValues(objBitmap.Height - 1, objBitmap.Width - 1, intByteCount2 - 1) As Byte
 
@@ -200,6 +201,7 @@ Public Class MatlabInterface
 
         'Unlock the bits.
         objBitmap.UnlockBits(bmpData)
+        objBitmap.Dispose()
 
         Return RGBValues
     End Function
