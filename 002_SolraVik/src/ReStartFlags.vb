@@ -87,7 +87,7 @@ Public Class ReStartFlags
     End Sub
 
     Public Shared Sub ClearFatalRestartFlag(force As Boolean)
-        If force OrElse _FatalRestartFlagActive = True Then
+        If force OrElse _FatalRestartFlagActive = False Then
             'The flag may be cleared by this process
             ClearRestartFlag(FATAL_RESTART_LABEL)
             _FatalRestartFlagActive = False
