@@ -174,7 +174,7 @@ Public Class FileClient
             If _taskList.Count > 0 Then 'if there are tasks to do.
                 ' Tasks run one at a time and stay in the list until they finish, so a task that
                 ' throws is picked up again on the next pass, after the 15 second wait.
-                Dim kvp As KeyValuePair(Of Integer, ClientTask) = _taskList.ElementAt(0)
+                Dim kvp As KeyValuePair(Of Integer, ClientTask) = _taskList.OrderBy(Function(x) x.Key).First()
                 Dim ID As Integer = kvp.Key
                 _taskList.TryGetValue(ID, _currentTask)
 
@@ -281,6 +281,7 @@ Public Class FileClient
         ' The task being worked on cannot be removed; the user only gets a beep.
         If task = _currentTask Then Beep() : Return
         Tasks.TryRemove(_lookupper.Item(task), task)
+        saveTaskList()
         RaiseEvent RefreshTasks()
     End Sub
 
