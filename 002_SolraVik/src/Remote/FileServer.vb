@@ -80,6 +80,11 @@ Public Class FileServer
             End If
 
 
+            If Not IsInsideSyncDir(_syncDir & "\" & serverMsg.FileListName & "\") Then
+                raiseNewTerminalTextMessage(Port & ": Error: invalid filelist requested", True, System.Drawing.Color.Red)
+                Send(New Errort("Invalid filelist"))
+                Return
+            End If
             _CurrentFileDir = _syncDir & "\" & serverMsg.FileListName
             raiseNewTerminalTextMessage(Port & ": Sending filelist " & serverMsg.FileListName, True, System.Drawing.Color.LimeGreen)
             If Not My.Computer.FileSystem.DirectoryExists(_CurrentFileDir) Then
