@@ -116,8 +116,11 @@ Public Class SplittedFilePart
             fs = New FileStream(newFilePath, FileMode.Append)
             fs.Position = _offset
         End Try
-        fs.Write(_data, 0, _data.Length - 1)
-        fs.Close()
+        Try
+            fs.Write(_data, 0, _data.Length - 1)
+        Finally
+            fs.Close()
+        End Try
 
         _writtenToFile = True
         forget()
