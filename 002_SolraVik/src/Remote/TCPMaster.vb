@@ -61,9 +61,7 @@ Namespace Remote
         ''' <remarks></remarks>
         Public Sub Close()
             If Not Object.Equals(Nothing, tcpclient) Then
-                If tcpclient.Connected Then
-                    tcpclient.Close()
-                End If
+                tcpclient.Close()
             End If
         End Sub
 
@@ -94,6 +92,7 @@ Namespace Remote
                 networkStream = tcpclient.GetStream()
             Else
                 If Not tcpclient.Connected Then
+                    tcpclient.Close()
                     tcpclient = New TcpClient(_settings.ServerAddress, _port)
                     networkStream = tcpclient.GetStream()
                 End If
