@@ -54,7 +54,7 @@ Namespace Scheduling
                     time = time.Subtract(New TimeSpan(0, 0, current.Second)) 'Force a match in minutes even if the starting time is not an integer-multiple of a minute.
                 End If
 
-                If RequestStart(current.AddMinutes(t_), duration, True) Then
+                If RequestStart(time, duration, True) Then
                     Return New TimeSpan(0, t_, 0) 'Return the timespan until the start of the measurement.
                 End If
             Next
@@ -95,7 +95,7 @@ Namespace Scheduling
                         Exit For
                     End If
                 Next
-                Dim day_ As Date = New Date(Now.Year, Now.Month, Now.Day, 0, 0, 0)
+                Dim day_ As Date = New Date(Now.Year, Now.Month, Now.Day, 0, 0, 0).AddDays(daysInAdvance)
 
                 'If a run hasn't been started and should have been started today
                 If Math.Abs(DateDiff(DateInterval.Day, Now, day_)) < 2 Then
