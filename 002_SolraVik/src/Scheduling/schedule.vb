@@ -138,9 +138,9 @@ Namespace Scheduling
                     Catch ex As Exception
                     End Try
                 End If
-                Dim fs As FileStream = New FileStream(filename, FileMode.Create)
-                binary.Serialize(fs, Me)
-                fs.Close()
+                Using fs As FileStream = New FileStream(filename, FileMode.Create)
+                    binary.Serialize(fs, Me)
+                End Using
             End If
         End Sub
 
