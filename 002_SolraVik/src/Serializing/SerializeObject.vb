@@ -58,8 +58,11 @@ Public Class SerializeObject
     Private Sub load_worker_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles load_worker.DoWork
         Dim FMT = New BinaryFormatter
         MS = New FileStream(_filename, FileMode.Open, FileAccess.Read, FileShare.Read)
-        _data = FMT.Deserialize(MS)
-        MS.Close()
+        Try
+            _data = FMT.Deserialize(MS)
+        Finally
+            MS.Close()
+        End Try
     End Sub
 
     Private Sub save_worker_DoWork(ByVal sender As BackgroundWorker, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles save_worker.DoWork
@@ -80,9 +83,12 @@ Public Class SerializeObject
 
         MS = New FileStream(_filename, FileMode.Create)
         MS2 = New MemoryStream()
-        FMT.Serialize(MS, _data)
-        sender.ReportProgress(100)
-        MS.Close()
+        Try
+            FMT.Serialize(MS, _data)
+            sender.ReportProgress(100)
+        Finally
+            MS.Close()
+        End Try
         If (sender.CancellationPending) Then
             My.Computer.FileSystem.DeleteFile(_filename)
             e.Cancel = True
