@@ -46,7 +46,7 @@ Partial Class DownloadingUpdateDialog
         '
         'btnAbort
         '
-        Me.btnAbort.DialogResult = System.Windows.Forms.DialogResult.Abort
+        Me.btnAbort.DialogResult = System.Windows.Forms.DialogResult.None
         Me.btnAbort.Location = New System.Drawing.Point(212, 82)
         Me.btnAbort.Name = "btnAbort"
         Me.btnAbort.Size = New System.Drawing.Size(75, 23)
