@@ -159,10 +159,20 @@ Public Class UImage
         Try
             'convert to BitmapSource
             Return BitmapSource.Create(bmpData.Width, bmpData.Height, bmp.HorizontalResolution, bmp.VerticalResolution,
-                PixelFormatConversion(bmp.PixelFormat), Nothing, bmpData.Scan0, bmpData.Stride * bmpData.Height, bmpData.Stride)
+                PixelFormatConversion(bmp.PixelFormat), CreatePalette(bmp), bmpData.Scan0, bmpData.Stride * bmpData.Height, bmpData.Stride)
         Finally
             bmp.UnlockBits(bmpData)
         End Try
+    End Function
+
+    Private Shared Function CreatePalette(ByVal bmp As Bitmap) As BitmapPalette
+        Dim entries As System.Drawing.Color() = bmp.Palette.Entries
+        If entries.Length = 0 Then Return Nothing
+        Dim colors As New List(Of System.Windows.Media.Color)(entries.Length)
+        For Each c As System.Drawing.Color In entries
+            colors.Add(System.Windows.Media.Color.FromArgb(c.A, c.R, c.G, c.B))
+        Next
+        Return New BitmapPalette(colors)
     End Function
 
     ''' <summary>
@@ -177,7 +187,7 @@ Public Class UImage
             Case System.Drawing.Imaging.PixelFormat.Format16bppRgb565
                 Return PixelFormats.Bgr565
             Case System.Drawing.Imaging.PixelFormat.Format24bppRgb
-                Return PixelFormats.Rgb24
+                Return PixelFormats.Bgr24
             Case System.Drawing.Imaging.PixelFormat.Format32bppRgb
                 Return PixelFormats.Bgr32
             Case System.Drawing.Imaging.PixelFormat.Format1bppIndexed
