@@ -34,7 +34,7 @@ Public Class UMath
 
         'Calculate shifted averages and other needed values.
         Dim xShiftedAverage As Double = crossSum / xValues.Length
-        Dim yShiftedAverage As Double = ySum / yValues.Length
+        Dim yShiftedAverage As Double = ySum / xValues.Length
 
         ' Sums are taken about the means. If all x are equal this sum is 0 and the slope is NaN or
         ' infinite; empty arrays give NaN.
