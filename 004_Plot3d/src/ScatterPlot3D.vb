@@ -50,6 +50,7 @@ Partial Public Class ScatterPlot3D
     Dim distance As Double = 4.0
 
     Dim _dots() As Point3D
+    Dim _dotsLock As New Object
     Dim _renderActive As New ManualResetEvent(initialState:=True)
     Dim _renderEvent As New AutoResetEvent(initialState:=True)
     Dim _newParticlesEvent As New AutoResetEvent(initialState:=True)
@@ -103,6 +104,7 @@ Partial Public Class ScatterPlot3D
         ' setup settings
         If _antiAliasing Then
             GL.Hint(HintTarget.LineSmoothHint, HintMode.Nicest)
+            GL.Enable(EnableCap.LineSmooth)
         End If
 
         GL.Enable(EnableCap.DepthTest)
@@ -164,8 +166,10 @@ Partial Public Class ScatterPlot3D
         GL.Vertex3(0, 0, 0)
         GL.Vertex3(0.0F, 0.0F, size)
 
+        GL.End()
         GL.LineWidth(1.0F)
         GL.Color3(rulerColor)
+        GL.Begin(BeginMode.Lines)
 
         Dim length1 As Single = size / 50.0F
         Dim length2 As Single = size / 100.0F
@@ -272,15 +276,15 @@ Partial Public Class ScatterPlot3D
         Normalize(p)
         ' The ring buffer is reallocated to exactly maxnumber entries when it is absent or was
         ' replaced by setDots or createRandomDots. partPointer keeps its value.
-        If _dots Is Nothing OrElse _dots.Length <> maxnumber Then
-            ReDim _dots(maxnumber - 1)
-        End If
+        ' The lock is the same one CreateDots holds while it reads.
+        SyncLock _dotsLock
+            If _dots Is Nothing OrElse _dots.Length <> maxnumber Then
+                ReDim _dots(maxnumber - 1)
+            End If
 
-        ' The lock is on the current array instance, the same one CreateDots locks while it reads.
-        SyncLock _dots
-            ' Only p.Length Mod maxnumber points are taken, from the start of p. With maxnumber
-            ' 100000, a batch of 250000 copies its first 50000.
-            Dim length As Integer = p.Length Mod maxnumber
+            ' At most maxnumber points are taken, from the start of p. With maxnumber
+            ' 100000, a batch of 250000 copies its first 100000.
+            Dim length As Integer = Math.Min(p.Length, maxnumber)
             Dim len1 As Integer = length
             ' The batch would run past the end, so only the part that fits goes at partPointer and
             ' the rest wraps to index 0. With maxnumber 100000, partPointer 99000 and 3000 points:
@@ -307,7 +311,7 @@ Partial Public Class ScatterPlot3D
     ''' </summary>
     Public Sub clearDots()
         If _dots IsNot Nothing Then
-            SyncLock _dots
+            SyncLock _dotsLock
                 _dots = Nothing
             End SyncLock
             _newParticlesEvent.Set()
@@ -322,8 +326,10 @@ Partial Public Class ScatterPlot3D
     Sub setDots(p() As Point3D)
 
         GLControl1.MakeCurrent()
-        _dots = p
-        Normalize(_dots)
+        SyncLock _dotsLock
+            _dots = p
+            Normalize(_dots)
+        End SyncLock
         _newParticlesEvent.Set()
         _renderEvent.Set()
     End Sub
@@ -339,7 +345,7 @@ Partial Public Class ScatterPlot3D
     ''' Per axis, start is the minimum and scale is max - min. For x values 2..6 that gives start 2
     ''' and scale 4, so x = 5 maps to 0.75. NaN and infinite coordinates are overwritten with 0 in
     ''' the caller's array before they are counted. An axis whose values are all equal gets a scale
-    ''' of 0.
+    ''' of 1.
     ''' </summary>
     Private Sub CalulcateScaling(dots() As Point3D)
         If dots IsNot Nothing Then
@@ -370,6 +376,9 @@ Partial Public Class ScatterPlot3D
             _yScale = maxY - minY
             _zStart = minZ
             _zScale = maxZ - minZ
+            If _xScale = 0 Then _xScale = 1
+            If _yScale = 0 Then _yScale = 1
+            If _zScale = 0 Then _zScale = 1
         Else
             _xStart = 0
             _xScale = 1
@@ -590,8 +599,8 @@ Partial Public Class ScatterPlot3D
     End Sub
 
     Private Sub CreateDots()
-        If Not _dots Is Nothing Then
-            SyncLock _dots
+        SyncLock _dotsLock
+            If Not _dots Is Nothing Then
                 GL.PointSize(2.0F)
                 GL.Begin(BeginMode.Points)
 
@@ -610,8 +619,8 @@ Partial Public Class ScatterPlot3D
 
                 GL.End()
 
-            End SyncLock
-        End If
+            End If
+        End SyncLock
     End Sub
 
     Private Sub CreateSurroundingList()
