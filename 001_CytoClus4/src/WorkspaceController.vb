@@ -1005,7 +1005,9 @@ Imports SolraVik.Serializing
         ' The default set is expected to have ListID 0. The rebuilt list holds only that set,
         ' and it is selected afterwards.
         Dim defaultSet = _sets.FindSetById(0)
+        Dim exclusiveSets As Boolean = _sets.ExclusiveSets
         _sets = New SetsList()
+        _sets.ExclusiveSets = exclusiveSets
         _sets.Add(defaultSet)
         For Each workfile As WorkFile In _workfiles
             workfile.DeleteAllSets()
