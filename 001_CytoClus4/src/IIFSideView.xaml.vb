@@ -694,7 +694,7 @@ Public Class IIFSideView
     End Sub
 
     Public Shared Function GetEncoder(ByVal format As ImageFormat) As ImageCodecInfo
-        Dim codecs() As ImageCodecInfo = ImageCodecInfo.GetImageDecoders()
+        Dim codecs() As ImageCodecInfo = ImageCodecInfo.GetImageEncoders()
         Dim codec As ImageCodecInfo
         For Each codec In codecs
             ' The first codec whose FormatID matches the format's Guid is returned, or Nothing if
