@@ -49,4 +49,21 @@ Public Class AppJobsTests_A
         End Using
     End Sub
 
+    <Fact>
+    Public Sub PulsePlotSettingsScaleInInchesAndTurnTheLengthsLabelOff()
+        Dim props As New PulseGraphProps()
+        Dim pane As New ZedGraph.GraphPane()
+        Dim label As New ZedGraph.TextObj("Length: 12", 0.02, 0.02)
+        props.Basedimension = 6
+        props.ShowLLabel = True
+        ' the particle viewer applies its settings again on each particle shown
+        props.ApplySettingsToGraphPane(pane, label)
+        props.ApplySettingsToGraphPane(pane, label)
+        ' ZedGraph takes the base dimension in inches: 6 cm
+        Assert.Equal(6 / 2.54, pane.BaseDimension, 3)
+        props.ShowLLabel = False
+        props.ApplySettingsToGraphPane(pane, label)
+        Assert.DoesNotContain(label, pane.GraphObjList)
+    End Sub
+
 End Class
