@@ -218,7 +218,7 @@ Namespace Data
         Public Sub SaveToFile(path As String)
             ' All particles: read again from the source file when it is there (ParticleReducer
             ' may have left a subset in memory), else the ones held.
-            ' ctrlNotepad renames the file to <name>.original before it saves the notes into <name>.
+            ' A file gone from path but kept as <name>.original (ctrlNotepad's backup) is read from there.
             If Not IO.File.Exists(_df.path) AndAlso IO.File.Exists(_df.path & ".original") Then _df.path &= ".original"
             Dim particles As IEnumerable(Of Particle) = SplittedParticles
             If _particleReducer > 0 AndAlso IO.File.Exists(_df.path) Then particles = DataFunctions.ReadParticles(Me, False)
