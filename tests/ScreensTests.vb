@@ -195,4 +195,51 @@ Public Class ScreensTests
             Assert.Equal(5, File.ReadAllLines(Directory.GetFiles(outDir, f & "_Default*_Listmode.csv").Single()).Length)
         Next
     End Sub
+
+    <Fact>
+    Public Sub ImageFocusLimitsKeepTheMinimumBelowTheMaximumAtTheTop()
+        Using limits As New ctrlImageFocusLimits()
+            limits.Enabled = True
+            Dim nudMin = Find(Of NumericUpDown)(limits, "nudFocusRangeMin")
+            Dim nudMax = Find(Of NumericUpDown)(limits, "nudFocusRangeMax")
+            nudMax.Value = nudMax.Maximum
+            Dim last As Single() = Nothing
+            AddHandler limits.ImageFocusLimitsChanged, Sub(lower, upper) last = {lower, upper}
+            nudMin.Value = nudMax.Maximum
+            Assert.Equal(19.9D, nudMin.Value)
+            Assert.Equal(20D, nudMax.Value)
+            Assert.Equal({19.9F, 20.0F}, last)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ExportImagesKeepsTheLockedRatioWithinTheSizeLimits()
+        Dim pane As New GraphPane(New RectangleF(0, 0, 800, 100), "", "", "")
+        Using dlg As New dlgExportImages(pane, New DotPlotProps(), "")
+            dlg.Show()
+            Dim numHeight = Find(Of NumericUpDown)(dlg, "numHeight")
+            Dim numWidth = Find(Of NumericUpDown)(dlg, "numWidth")
+            numHeight.Value = 10
+            Assert.Equal(30D, numWidth.Value)
+            Assert.Equal(3.75D, numHeight.Value)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LongJobReportsAFailedJob()
+        Using dlg As New dlgLongJob("Job", Sub(sender, e) Throw New IOException("disk full"), WhenFinished.WaitForOk, Cancel.Allowed)
+            Dim watch = Stopwatch.StartNew()
+            Using tmr As New System.Windows.Forms.Timer With {.Interval = 50}
+                AddHandler tmr.Tick, Sub()
+                                         If Find(Of Button)(dlg, "btnOK").Enabled OrElse watch.Elapsed.TotalSeconds > 30 Then
+                                             tmr.Stop()
+                                             dlg.Hide()
+                                         End If
+                                     End Sub
+                tmr.Start()
+                dlg.ShowDialog()
+            End Using
+            Assert.Equal("Failed: disk full", Find(Of System.Windows.Forms.Label)(dlg, "lblMessage").Text)
+        End Using
+    End Sub
 End Class
