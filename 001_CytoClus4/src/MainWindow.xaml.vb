@@ -789,7 +789,7 @@ Partial Public Class MainWindow
             Dim ws As SolraVik.Data.Analysis.Workspace = Nothing
             If fi.Extension = ".cws" Then
                 ws = SolraVik.Serializing.Serializing.loadFromFile(Of SolraVik.Data.Analysis.Workspace)(dlg.FileName)
-            ElseIf fi.Extension = ".xml" Then
+            ElseIf String.Equals(fi.Extension, ".xml", StringComparison.OrdinalIgnoreCase) Then
                 ' The old XML format is read against the active file's data, so a loaded file is
                 ' needed. The import button is only enabled once files are loaded.
                 ws = New SolraVik.Data.Analysis.CC3WorkspaceReader(dlg.FileName, _wsc.getActiveWorkFile().Datafile).Workspace

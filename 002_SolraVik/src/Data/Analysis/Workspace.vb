@@ -53,7 +53,7 @@ Namespace Data.Analysis
 
             Dim info As IO.FileInfo = New IO.FileInfo(filename)
             Dim workspace As Workspace = Nothing
-            If info.Extension = ".xml" Then
+            If String.Equals(info.Extension, ".xml", StringComparison.OrdinalIgnoreCase) Then
                 Dim cc3Reader As CC3WorkspaceReader = New CC3WorkspaceReader(filename, datafile)
                 workspace = cc3Reader.Workspace
             ElseIf info.Extension = ".cws" Or info.Name.StartsWith("autoresume") And info.Extension = "" Then
