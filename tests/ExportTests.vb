@@ -254,6 +254,36 @@ Public Class ExportTests
     End Sub
 
     <Fact>
+    Public Sub ListmodeWithNoChannelsOrParametersChosenExportsAllValues()
+        Dim src = MakeFile("all")
+        Dim dfw As New DataFileWrapper(src, False)
+        Dim es = Settings("big")
+        es.SelectedListmodeChannels = {} : es.SelectedListmodeParameters = {}
+        es.ListmodeExport = True : es.ListMode_csv = True
+        Call New DataExporter(dfw, es).export(Nothing, CancellationToken.None, src, dfw, MakeSets(dfw))
+
+        Dim csv = File.ReadAllLines(OutFile("all_big_Listmode.csv")).Select(Function(l) l.Split(","c)).ToArray()
+        Dim ch = _cs.ChannelList(1).ToString()
+        Assert.Contains($"{ch} Total", csv(0))
+        Assert.Contains($"{ch} Maximum", csv(0))
+        Assert.Contains("Arrival Time", csv(0))
+        Assert.Equal(4, csv.Length)
+        Assert.All(csv, Sub(r) Assert.Equal(csv(0).Length, r.Length))
+    End Sub
+
+    <Fact>
+    Public Sub MatlabRgbArrayOfANarrowImageHoldsEachPixel()
+        Using bmp As New Bitmap(2, 1, Imaging.PixelFormat.Format24bppRgb)
+            bmp.SetPixel(0, 0, Color.FromArgb(10, 20, 30))
+            bmp.SetPixel(1, 0, Color.FromArgb(40, 50, 60))
+            Dim rgb = Interfaces.MatlabInterface.getRGBArrayFromImage(bmp)
+            ' Three bytes a pixel, in GDI+ order: blue, green, red
+            Assert.Equal(3, rgb.GetLength(2))
+            Assert.Equal({30, 20, 10, 60, 50, 40}, {rgb(0, 0, 0), rgb(0, 0, 1), rgb(0, 0, 2), rgb(0, 1, 0), rgb(0, 1, 1), rgb(0, 1, 2)}.Select(Function(b) CInt(b)))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub UnknownSelectedSetStopsTheExport()
         Dim src = MakeFile("un")
         Dim dfw As New DataFileWrapper(src, False)
