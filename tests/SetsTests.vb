@@ -300,6 +300,14 @@ Public Class SetsTests
     End Sub
 
     <Fact>
+    Public Sub CC3WorkspaceWithAnUpperCaseExtensionLoads()
+        Dim upper = Path.Combine(_dir, "CC3UPPER.XML")
+        File.Move(WriteCC3Workspace("RECT", 0, 1.0E+30, 0), upper)
+        Dim ws = Workspace.Load(upper, _dfw)
+        Assert.Equal({"Default (all)", "SetA", "SetB"}, ws.Sets.Select(Function(s) s.Name))
+    End Sub
+
+    <Fact>
     Public Sub CC3WorkspaceWithAnUnknownGateTypeFails()
         Dim file = WriteCC3Workspace("ELLIPSE", 1, 2, 0)
         Assert.Throws(Of CC3WorkspaceReader.GateNotSupportedException)(Function() New CC3WorkspaceReader(file, _dfw))
