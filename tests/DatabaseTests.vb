@@ -203,6 +203,22 @@ Public Class DatabaseTests
     End Sub
 
     <Fact>
+    Public Sub FolderDroppedAndAddedAgainWhilePausedStaysTracked()
+        MakeFile("a", "one.cyz", 3)
+        Dim rec As New Recorder
+        Using rec.Db
+            rec.Start(Folder("a"))
+            rec.WaitForUpdate("one.cyz")
+            Assert.True(Task.Run(Sub() rec.Db.pauseScanner()).Wait(5000))
+            rec.Start()
+            rec.Start(Folder("a"))
+            rec.Db.resumeScanner()
+            Assert.True(rec.WaitFor(Function() rec.Rows("added", "one.cyz").Count >= 2))
+            Assert.Equal({Folder("a")}, rec.Db.SourceFolders)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ColumnsHoldWhatTheDatabaseViewShowsWithFormatsAndVisibility()
         Dim grid = cyzDB.GetAllFileColumns(cyzDB.modeEnum.cytoFileMode)
         Dim names = grid.Item1.Select(Function(c) c.ColumnName).ToList()
