@@ -158,6 +158,18 @@ Public Class GuiTests
     End Sub
 
     <Fact>
+    Public Sub ParameterChannelSelectorTable_LoadedAgainForOtherMachine_HasItsChannels()
+        Using frm As New Form, table As New ctrlParameterChannelSelectorTable(_cs)
+            frm.Controls.Add(table)
+            table.initialize(_iifCs)
+            frm.Show()
+            Dim sel = table.getSelectionArray()
+            Assert.Equal(_iifCs.ChannelList.Count, sel.GetLength(1))
+            Assert.Equal(0, sel.Cast(Of Boolean).Count(Function(b) b))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SmallWidgets_Open()
         Using frm As New Form, tt As New TimeText With {.Maximum = 100}, cb As New CheckButton With {.Location = New Point(0, 40), .Checked = True}
             frm.Controls.AddRange({tt, cb})
