@@ -62,6 +62,7 @@ Public Class FileClient
                 ' Loaded tasks get new IDs starting from the current generator value, so IDs saved
                 ' in the file are not kept.
                 Dim list() As KeyValuePair(Of Integer, ClientTask) = loadFromFile(_taskListFile) 'Load last tasklist, could be incomplete.
+                Array.Sort(list, Function(a, b) a.Key.CompareTo(b.Key)) 'The file keeps enumeration order; the saved IDs give the queue order.
                 For i = 0 To list.Length - 1
                     _taskList.TryAdd(_idgenerator, list(i).Value) 'Adds task list to tasklist that still needs to be processed.
                     _lookupper.Add(list(i).Value, _idgenerator)
