@@ -12,6 +12,14 @@ Public Class UtilsTests
     End Sub
 
     <Fact>
+    Public Sub LinearRegressionIgnoresExtraYValues()
+        ' y = 2x on the three x values; the fourth y has no x and is left out.
+        Dim fit = UMath.LinearRegression({1.0, 2.0, 3.0}, {2.0, 4.0, 6.0, 100.0})
+        Assert.Equal(0.0, fit.Item1, 9)
+        Assert.Equal(2.0, fit.Item2, 9)
+    End Sub
+
+    <Fact>
     Public Sub LegalizeNameReplacesIllegalCharacters()
         Assert.Equal("set_1_a", UFile.LegalizeName("set/1" & ChrW(0) & "a", "_"c))
     End Sub
