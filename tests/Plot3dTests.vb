@@ -64,6 +64,15 @@ Public Class Plot3dTests
     End Sub
 
     <Fact>
+    Public Sub ASinglePointStaysInTheView()
+        Using plot As New ScatterPlot3D()
+            Dim p = {New Point3D With {.x = 3, .y = 4, .z = 5, .Color = Color.Red}}
+            plot.setDots(p)
+            Assert.Equal({0.0F, 0.0F, 0.0F}, {p(0).x, p(0).y, p(0).z})
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ChoosingAnAxisFromTheMenuRaisesUpdateDefinition()
         Using plot As New CytoScatterPlot3D()
             plot.Init(_cs, False)
