@@ -85,12 +85,34 @@ Public Class SchedulingTests
     <Fact>
     Public Sub ScheduleBlocksShutdownBeforeTheNextRun()
         Dim nextRun = Now.AddMinutes(5)
-        ' The task only looks at today's hours, so a run after midnight is not checked here.
-        If nextRun.Date <> Now.Date Then Return
         Dim s As New Schedule(Nothing)
         s.addTask(MakeTask(Now.AddHours(-1), Now.AddDays(1), AllDays, AllHours, {nextRun.Minute}))
         Assert.Equal(1, s.Length)
         Assert.False(s.instrumentCanShutdown(600))
         Assert.True(s.instrumentCanShutdown(60))
+    End Sub
+
+    <Fact>
+    Public Sub ARunOnAnotherWeekdayDoesNotBlockShutdown()
+        ' Only the day after tomorrow, at the minute that comes five minutes from now.
+        Dim t = MakeTask(Now.AddHours(-1), Now.AddDays(8), {CInt(Now.AddDays(2).DayOfWeek)}, AllHours, {Now.AddMinutes(5).Minute})
+        Assert.True(t.InstrumentCanShutDown(600))
+    End Sub
+
+    <Fact>
+    Public Sub AnUnforcedClearRemovesAFatalRestartFlagThisProcessDidNotSet()
+        Dim oldDir = SolraVik.Dirs.stdScheduleDirPath
+        SolraVik.Dirs.stdScheduleDirPath = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())
+        IO.Directory.CreateDirectory(SolraVik.Dirs.stdScheduleDirPath)
+        Try
+            ' The flag file is left by the process that restarted this one.
+            IO.File.WriteAllText(IO.Path.Combine(SolraVik.Dirs.stdScheduleDirPath, SolraVik.ReStartFlags.FATAL_RESTART_LABEL & ".txt"), "")
+            Assert.True(SolraVik.ReStartFlags.IsFatalRestart())
+            SolraVik.ReStartFlags.ClearFatalRestartFlag(False)
+            Assert.False(SolraVik.ReStartFlags.IsFatalRestart())
+        Finally
+            IO.Directory.Delete(SolraVik.Dirs.stdScheduleDirPath, True)
+            SolraVik.Dirs.stdScheduleDirPath = oldDir
+        End Try
     End Sub
 End Class
