@@ -1298,7 +1298,8 @@ Partial Public Class ctrlDotPlotViewPort
     ''' <remarks></remarks>
     Private Function TransformPointList(pl As List(Of PointF)) As List(Of PointF)
         ' Gate outlines may contain infinite coordinates. These are clamped to the control edges:
-        ' negative infinity to pixel 0 and positive infinity to the last pixel in that dimension,
+        ' on X negative infinity to pixel 0 and positive infinity to the last pixel; on Y, which grows
+        ' downward on screen, positive infinity to pixel 0 and negative infinity to the last pixel,
         ' in control coordinates. Finite points go through the pane's current scale, so outlines
         ' follow zoom and pan.
         Return (From p As PointF In pl
@@ -1310,9 +1311,9 @@ Partial Public Class ctrlDotPlotViewPort
                                       dotPlotPane.Width - 1,
                                       dotPlotPane.GraphPane.GeneralTransform(p, CoordType.AxisXYScale).X)),
                               If(Single.IsNegativeInfinity(p.Y),
-                                 0,
+                                 dotPlotPane.Height - 1,
                                   If(Single.IsPositiveInfinity(p.Y),
-                                      dotPlotPane.Height - 1,
+                                      0,
                                       dotPlotPane.GraphPane.GeneralTransform(p, CoordType.AxisXYScale).Y))),
                     dotPlotPane.GraphPane.GeneralTransform(p, CoordType.AxisXYScale))).ToList
     End Function
