@@ -337,7 +337,7 @@ Public Class dlgExportImages
     End Sub
 
     Private Function GetEncoder(ByVal format As ImageFormat) As ImageCodecInfo
-        For Each codec As ImageCodecInfo In ImageCodecInfo.GetImageDecoders()
+        For Each codec As ImageCodecInfo In ImageCodecInfo.GetImageEncoders()
             ' Matches on the format GUID. Returns Nothing when no codec matches.
             If codec.FormatID = format.Guid Then Return codec
         Next
