@@ -62,6 +62,7 @@ Public Class FileClient
                 ' Loaded tasks get new IDs starting from the current generator value, so IDs saved
                 ' in the file are not kept.
                 Dim list() As KeyValuePair(Of Integer, ClientTask) = loadFromFile(_taskListFile) 'Load last tasklist, could be incomplete.
+                Array.Sort(list, Function(a, b) a.Key.CompareTo(b.Key)) 'The file keeps enumeration order; the saved IDs give the queue order.
                 For i = 0 To list.Length - 1
                     _taskList.TryAdd(_idgenerator, list(i).Value) 'Adds task list to tasklist that still needs to be processed.
                     _lookupper.Add(list(i).Value, _idgenerator)
@@ -174,7 +175,7 @@ Public Class FileClient
             If _taskList.Count > 0 Then 'if there are tasks to do.
                 ' Tasks run one at a time and stay in the list until they finish, so a task that
                 ' throws is picked up again on the next pass, after the 15 second wait.
-                Dim kvp As KeyValuePair(Of Integer, ClientTask) = _taskList.ElementAt(0)
+                Dim kvp As KeyValuePair(Of Integer, ClientTask) = _taskList.OrderBy(Function(x) x.Key).First()
                 Dim ID As Integer = kvp.Key
                 _taskList.TryGetValue(ID, _currentTask)
 
@@ -281,6 +282,7 @@ Public Class FileClient
         ' The task being worked on cannot be removed; the user only gets a beep.
         If task = _currentTask Then Beep() : Return
         Tasks.TryRemove(_lookupper.Item(task), task)
+        saveTaskList()
         RaiseEvent RefreshTasks()
     End Sub
 

@@ -37,6 +37,7 @@ Namespace Data.Analysis
             Me.New(datafile)
             Me.Version = other.Version
             Me.Sets = other.Sets
+            Me.HistogramPlots = other.HistogramPlots
             Me.Dotplots = other.Dotplots
             Me.PulsePlotIsOpen = other.PulsePlotIsOpen
             Me.MarkedParts = other.MarkedParts
@@ -52,11 +53,13 @@ Namespace Data.Analysis
 
             Dim info As IO.FileInfo = New IO.FileInfo(filename)
             Dim workspace As Workspace = Nothing
-            If info.Extension = ".xml" Then
+            If String.Equals(info.Extension, ".xml", StringComparison.OrdinalIgnoreCase) Then
                 Dim cc3Reader As CC3WorkspaceReader = New CC3WorkspaceReader(filename, datafile)
                 workspace = cc3Reader.Workspace
             ElseIf info.Extension = ".cws" Or info.Name.StartsWith("autoresume") And info.Extension = "" Then
                 workspace = CType(loadFromFile(filename), Workspace)
+            Else
+                Throw New Exception("Unsupported workspace file type: " & info.Name)
             End If
 
             ' update workspace to this datafile
