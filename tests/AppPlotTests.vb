@@ -6,8 +6,8 @@ Imports SolraVik.Data.ParticleHandling.Channel
 Imports SolraVik.PlotSettings
 Imports Xunit
 
-''' <summary>Application jobs 1-4, 16, 17 (start, files, workspaces, add plot, preferences, help).</summary>
-Public Class AppJobsTests_A
+''' <summary>The application's plot list and the pulse plot settings.</summary>
+Public Class AppPlotTests
 
     ''' <summary>A list source giving fixed definitions, as the presets and the often-used plots do.</summary>
     Private Class FixedPlots

@@ -4,8 +4,8 @@ Imports SolraVik.Data.Analysis
 Imports SolraVik.Data.ParticleHandling.Channel
 Imports Xunit
 
-''' <summary>Dot plot gates and the image-focus sets (audit of jobs 5 and 6).</summary>
-Public Class AppJobsTests_B
+''' <summary>Dot plot gates and the image-focus sets.</summary>
+Public Class GateAndImageFocusTests
 
     Private ReadOnly _cs As SolraVikSetting = Machines.getCytoSettings(Machines.Galdera_SerNr)
 
