@@ -425,9 +425,9 @@ Public Class IIFSideView
     Private Sub CreateSaveImagesCommand()
         _saveImagesCmd = New RelayCommand( _
             New Action(Of Object)(AddressOf ExecuteSaveImagesCmd), _
-            New Predicate(Of Object)(AddressOf CanExecuteSaveIamgesCmd))
+            New Predicate(Of Object)(AddressOf CanExecuteSaveImagesCmd))
     End Sub
-    Private Function CanExecuteSaveIamgesCmd(ByVal param As Object) As Boolean
+    Private Function CanExecuteSaveImagesCmd(ByVal param As Object) As Boolean
         Return (_workfile IsNot Nothing AndAlso _workfile.Datafile IsNot Nothing AndAlso _workfile.Datafile.MeasurementSettings.IIFCheck)
     End Function
 

@@ -31,7 +31,7 @@ Public Class ImageMDI
     Private _scaleFactor As Double = 1.0
 
     ' The optical magnification factor
-    Private _opticalMaginification As Double
+    Private _opticalMagnification As Double
 
     Private _moving As Boolean = False
 
@@ -53,7 +53,7 @@ Public Class ImageMDI
         _imagedParticle = ip
         ' The optical magnification comes from the particle's settings, while the μm-per-pixel
         ' scale comes from the datafile's settings.
-        _opticalMaginification = _imagedParticle.CytoSettings.iif.opticalMagnification
+        _opticalMagnification = _imagedParticle.CytoSettings.iif.opticalMagnification
         _imageScaleMuPerPixel = _workfile.Datafile.CytoSettings.iif.ImageScaleMuPerPixel
 
         ' The XAML bindings to Text and Image resolve against this control itself.
@@ -528,7 +528,7 @@ Public Class ImageMDI
     Private Sub UpdateText()
         ' For example, a zoom of 1.1 with an optical magnification of 20 reads "magnification=22
         ' (110%)".
-        _text = $"Particle # {_imagedParticle.ID}, magnification={_scaleFactor * _opticalMaginification:#0.#} ({CInt(_scaleFactor * 100)}%)"
+        _text = $"Particle # {_imagedParticle.ID}, magnification={_scaleFactor * _opticalMagnification:#0.#} ({CInt(_scaleFactor * 100)}%)"
         RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs("Text"))
     End Sub
 

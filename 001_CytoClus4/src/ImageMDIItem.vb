@@ -94,10 +94,10 @@ Public Class ImageMDIItem
 
 	Protected Overrides Sub _updateParticleSelected(src As UpdateOrigin)
 		Dim p = Me._workspaceFile.selectedParticle
-		' Only a particle with an image, and only the viewer that IAmLastImageVier picks, follows
+		' Only a particle with an image, and only the viewer that IsLastImageViewer picks, follows
 		' the selection. Other image viewers keep their particle. AndAlso stops before the cast
 		' when there is no image.
-		If p.hasImage AndAlso Me._workspaceFile.IAmLastImageVier(Me) Then
+		If p.hasImage AndAlso Me._workspaceFile.IsLastImageViewer(Me) Then
 			CType(Me.WPFControl, ImageMDI).SetNewParticle(CType(p, ImagedParticle))
 			ParticleID = p.ID
 		End If

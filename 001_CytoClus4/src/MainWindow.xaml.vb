@@ -39,7 +39,7 @@ Partial Public Class MainWindow
     ''' log. The handler only logs; it does not keep the process alive.
     ''' </summary>
     <HandleProcessCorruptedStateExceptions()>
-    Public Sub UnhandledExcpetionHandler(sender As Object, args As UnhandledExceptionEventArgs)
+    Public Sub UnhandledExceptionHandler(sender As Object, args As UnhandledExceptionEventArgs)
         Dim ex As Exception = DirectCast(args.ExceptionObject, Exception)
         _log.Fatal("Unhandled exception, Terminating application!", ex)
     End Sub
@@ -78,7 +78,7 @@ Partial Public Class MainWindow
         ' Log lines written from this thread carry the "Gui" tag.
         log4net.ThreadContext.Properties("Thread") = "Gui"
 
-        AddHandler AppDomain.CurrentDomain.UnhandledException, AddressOf UnhandledExcpetionHandler
+        AddHandler AppDomain.CurrentDomain.UnhandledException, AddressOf UnhandledExceptionHandler
 
         _log.InfoFormat("Started Product: '{0}'", Me._productName)
 

@@ -1249,7 +1249,7 @@ Public Class WorkFile
         imviewer.DeInit()
     End Sub
 
-    Public Function IAmLastImageVier(ByVal imviewer As ImageMDIItem) As Boolean
+    Public Function IsLastImageViewer(ByVal imviewer As ImageMDIItem) As Boolean
         ' False when no viewers are open.
         Return _imageViewers.Count > 0 AndAlso imviewer Is _imageViewers(_imageViewers.Count - 1)
     End Function

@@ -1071,23 +1071,23 @@ Imports SolraVik.Serializing
         ' "New Set N" names are parsed from index 8, after "New Set ". A non-numeric suffix
         ' counts as 0 and plain "New Set" counts as 1. E.g. {} gives "New Set", {"New Set"}
         ' gives "New Set 2", and {"New Set", "New Set 4"} gives "New Set 5".
-        Dim higestNumber As Integer = -1
+        Dim highestNumber As Integer = -1
         For Each localSet As CytoSet In Sets
             'If no other setnames start with "New Set" name the new set "New Set"
             If localSet.Name.StartsWith("New Set") And Not localSet.Name.Equals("New Set") Then
                 Dim nr As Integer
                 Int32.TryParse(localSet.Name.Substring(8), nr)
-                higestNumber = Math.Max(nr, higestNumber)
+                highestNumber = Math.Max(nr, highestNumber)
             ElseIf localSet.Name.Equals("New Set") Then
-                higestNumber = Math.Max(higestNumber, 1)
+                highestNumber = Math.Max(highestNumber, 1)
             End If
         Next
 
-        If higestNumber = -1 Then
+        If highestNumber = -1 Then
             Return String.Format("New Set")
         Else
             'We have found a highest number, we return that number+1
-            Return String.Format("New Set {0}", higestNumber + 1)
+            Return String.Format("New Set {0}", highestNumber + 1)
         End If
     End Function
 

@@ -347,7 +347,7 @@ Partial Public Class ScatterPlot3D
     ''' the caller's array before they are counted. An axis whose values are all equal gets a scale
     ''' of 1.
     ''' </summary>
-    Private Sub CalulcateScaling(dots() As Point3D)
+    Private Sub CalculateScaling(dots() As Point3D)
         If dots IsNot Nothing Then
             Dim maxX As Double = Double.MinValue
             Dim maxY As Double = Double.MinValue
@@ -400,7 +400,7 @@ Partial Public Class ScatterPlot3D
     End Sub
     Private Sub Normalize(dots() As Point3D)
         If dots IsNot Nothing Then
-            CalulcateScaling(dots)
+            CalculateScaling(dots)
 
             For i = 0 To dots.Length - 1
                 Normalize(dots(i))

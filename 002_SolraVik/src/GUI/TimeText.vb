@@ -28,10 +28,10 @@ Public Class TimeText
         End Set
     End Property
 
-    Public Event ValuaChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Public Event ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs)
 
     Private Sub Numeric_ValueChanged(sender As Object, e As EventArgs) Handles NumericUpDownSeconds.ValueChanged, NumericUpDownMinutes.ValueChanged
-        ' Setting TotalSeconds here re-enters this handler, so ValuaChanged can fire several times
+        ' Setting TotalSeconds here re-enters this handler, so ValueChanged can fire several times
         ' for one edit.
         If TotalSeconds < _minimum Then
             TotalSeconds = _minimum
@@ -40,7 +40,7 @@ Public Class TimeText
             TotalSeconds = _maximum
         End If
 
-        RaiseEvent ValuaChanged(sender, e)
+        RaiseEvent ValueChanged(sender, e)
     End Sub
 
     Private _minimum As Integer = 0

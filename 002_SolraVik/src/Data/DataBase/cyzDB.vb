@@ -200,12 +200,12 @@ Namespace Data.DataBase
                     ' meant for the other mode are ignored.
                     For Each a In pd.Attributes
                         If mode = modeEnum.dbctrl AndAlso a.GetType Is GetType(DataBase.Attributes.InVisibleInDBControlAttribute) Then
-                            If (DirectCast(a, DataBase.Attributes.InVisibleInDBControlAttribute).invisble) Then
+                            If (DirectCast(a, DataBase.Attributes.InVisibleInDBControlAttribute).invisible) Then
                                 visible = False
                             End If
                             Exit For
                         ElseIf mode = modeEnum.filectrl AndAlso a.GetType Is GetType(DataBase.Attributes.InVisibleInFileOverviewControlAttribute) Then
-                            If (DirectCast(a, DataBase.Attributes.InVisibleInFileOverviewControlAttribute).invisble) Then
+                            If (DirectCast(a, DataBase.Attributes.InVisibleInFileOverviewControlAttribute).invisible) Then
                                 visible = False
                             End If
                             Exit For

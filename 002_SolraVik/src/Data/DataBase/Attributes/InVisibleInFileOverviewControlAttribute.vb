@@ -1,21 +1,21 @@
 Namespace Data.DataBase.Attributes
     Public Class InVisibleInFileOverviewControlAttribute
         Inherits System.Attribute
-        Private _invisble As Boolean
+        Private _invisible As Boolean
         ''' <summary>
         ''' when true the column wont appear in the fileoverviewList
         ''' </summary>
-        Public Property invisble() As Boolean
+        Public Property invisible() As Boolean
             Get
-                Return Me._invisble
+                Return Me._invisible
             End Get
             Set(ByVal StrVal As Boolean)
-                Me._invisble = StrVal
+                Me._invisible = StrVal
             End Set
         End Property
 
-        Public Sub New(ByVal invisble As Boolean)
-            Me._invisble = invisble
+        Public Sub New(ByVal invisible As Boolean)
+            Me._invisible = invisible
         End Sub
     End Class
 End Namespace
