@@ -66,9 +66,7 @@ Namespace Remote
             Try
                 If networkStream.CanRead Then
                     Dim bFormat As New BinaryFormatter
-                    Dim somet As SerializedObjectForTCP
-                    somet = CType(bFormat.Deserialize(networkStream), SerializedObjectForTCP)
-                    Return somet
+                    Return CType(bFormat.Deserialize(networkStream), SerializedObjectForTCP)
                 Else
                     Thread.Sleep(1000)
                     tcpLis = New TcpListener(IPAddress.Any, _port)

@@ -302,8 +302,7 @@ Namespace Data.DataBase
                     Return folderInfoLocal.Name
                 Case "File size"
                     ' Bytes are converted to decimal megabytes, e.g. 2,500,000 bytes gives 2.5.
-                    Dim size As Double = CDbl(file.Length) / 1000000.0
-                    Return size
+                    Return CDbl(file.Length) / 1000000.0
                 Case "Uploaded"
                     ' Always False.
                     Return False
