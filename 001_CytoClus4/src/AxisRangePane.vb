@@ -9,9 +9,9 @@ Public Class AxisRangePane
     Public Sub New()
         InitializeComponent()
         tbXmin.Text = CStr(0.1)
-        tbXmax.Text = CStr(1000)
+        tbXmax.Text = "1000"
         tbYmin.Text = CStr(0.1)
-        tbYmax.Text = CStr(1000)
+        tbYmax.Text = "1000"
     End Sub
 
     Public Sub New(ByVal xmin As Double, ByVal xmax As Double, ByVal ymin As Double, ByVal ymax As Double)

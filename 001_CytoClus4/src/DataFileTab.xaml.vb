@@ -581,7 +581,7 @@ done:
                 ' Titles must look like "<word> <number>". For example, "Plot 3" with d(3) = 5
                 ' becomes "Plot 5" and ContentId "plot_Plot 5_id". A title without a numeric
                 ' second word throws here.
-                Dim i As Integer = CInt(CStr(x.Title.Split(" "c)(1)))
+                Dim i As Integer = CInt(x.Title.Split(" "c)(1))
                 If d.ContainsKey(i) Then
                     x.Title = x.Title.Split(" "c)(0) & " " & CStr(d(i))
                     x.ContentId = "plot_" & x.Title & "_id"

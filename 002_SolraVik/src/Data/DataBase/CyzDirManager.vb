@@ -361,7 +361,7 @@ Namespace Data.DataBase
                 row1.Item(DBHeader_Folder) = New DirectoryInfo(_folder).Name
                 row1.Item(DBHeader_FolderPath) = info.DirectoryName
                 ' Size is in decimal megabytes, so 2,500,000 bytes gives 2.5.
-                row1.Item(DBHeader_File_size) = CType(info.Length / 1000000.0, Double)
+                row1.Item(DBHeader_File_size) = info.Length / 1000000.0
                 row1.Item(DBHeader_Date_modified) = info.LastWriteTime
                 row1.Item(DBHeader_Date_created) = info.CreationTime
                 row1.Item(DBHeader_Last_used) = info.LastAccessTime
@@ -553,7 +553,7 @@ Namespace Data.DataBase
                     ' takes the path from FileInfo.
                     row.Item(DBHeader_Folder) = Path.GetFileName(_folder)
                     row.Item(DBHeader_FolderPath) = _folder
-                    row.Item(DBHeader_File_size) = CType(fi.Length / 1000000.0, Double)
+                    row.Item(DBHeader_File_size) = fi.Length / 1000000.0
                     row.Item(DBHeader_Date_modified) = fi.LastWriteTime
                     row.Item(DBHeader_Date_created) = fi.CreationTime
                     row.Item(DBHeader_Last_used) = fi.LastAccessTime
