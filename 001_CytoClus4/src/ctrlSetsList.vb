@@ -434,10 +434,10 @@ Public Class ctrlSetsList
         n.Cells(SetTreeColumnIdx).Style.Font = _boldFont
 
         ' Copy the color of the set to the SetImage
-        n.Cells(1).Style.BackColor = s.colorOfSet
-        n.Cells(1).Style.SelectionBackColor = s.colorOfSet
-        n.Cells(2).Style.BackColor = s.colorOfSet
-        n.Cells(2).Style.SelectionBackColor = s.colorOfSet
+        n.Cells(SetColorColumnIdx).Style.BackColor = s.colorOfSet
+        n.Cells(SetColorColumnIdx).Style.SelectionBackColor = s.colorOfSet
+        n.Cells(SetVisibleColumnIdx).Style.BackColor = s.colorOfSet
+        n.Cells(SetVisibleColumnIdx).Style.SelectionBackColor = s.colorOfSet
         Return n
     End Function
 
@@ -452,7 +452,7 @@ Public Class ctrlSetsList
         n.DefaultCellStyle.BackColor = Color.LightGray
         ' Child rows show grey instead of the set colour. updateSetColors touches top-level rows
         ' only, so children stay grey.
-        n.Cells(1).Style.SelectionBackColor = Color.LightGray
+        n.Cells(SetColorColumnIdx).Style.SelectionBackColor = Color.LightGray
         Return n
     End Function
 
