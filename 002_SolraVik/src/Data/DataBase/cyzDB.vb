@@ -200,12 +200,12 @@ Namespace Data.DataBase
                     ' meant for the other mode are ignored.
                     For Each a In pd.Attributes
                         If mode = modeEnum.dbctrl AndAlso a.GetType Is GetType(DataBase.Attributes.InVisibleInDBControlAttribute) Then
-                            If (DirectCast(a, DataBase.Attributes.InVisibleInDBControlAttribute).invisble) Then
+                            If (DirectCast(a, DataBase.Attributes.InVisibleInDBControlAttribute).invisible) Then
                                 visible = False
                             End If
                             Exit For
                         ElseIf mode = modeEnum.filectrl AndAlso a.GetType Is GetType(DataBase.Attributes.InVisibleInFileOverviewControlAttribute) Then
-                            If (DirectCast(a, DataBase.Attributes.InVisibleInFileOverviewControlAttribute).invisble) Then
+                            If (DirectCast(a, DataBase.Attributes.InVisibleInFileOverviewControlAttribute).invisible) Then
                                 visible = False
                             End If
                             Exit For
@@ -302,8 +302,7 @@ Namespace Data.DataBase
                     Return folderInfoLocal.Name
                 Case "File size"
                     ' Bytes are converted to decimal megabytes, e.g. 2,500,000 bytes gives 2.5.
-                    Dim size As Double = CDbl(file.Length) / 1000000.0
-                    Return size
+                    Return CDbl(file.Length) / 1000000.0
                 Case "Uploaded"
                     ' Always False.
                     Return False
