@@ -15,8 +15,6 @@ Public Class dlgAddHist
     Dim _wsc As WorkspaceController
     Dim _definition As HistPlotDefinition
 
-    Private Declare Auto Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
-
     Public Sub New(ByRef w As WorkspaceController)
         Me.New(w.getActiveWorkFile().Datafile)
         _wsc = w
@@ -28,9 +26,7 @@ Public Class dlgAddHist
     ''' </summary>
     Private Sub New(ByVal datafile As DataFileWrapper)
         InitializeComponent()
-        Dim hIcon As IntPtr = My.Resources.icon_addplot.GetHicon()
-        Me.Icon = CType(System.Drawing.Icon.FromHandle(hIcon).Clone(), System.Drawing.Icon)
-        If Environment.OSVersion.Platform = PlatformID.Win32NT Then DestroyIcon(hIcon)
+        Me.Icon = Utils.UImage.IconFromBitmap(My.Resources.icon_addplot)
         _axisSelector = New ctrlAxisSelector(datafile)
         _axisSelector.ShowLogCheck = False
         _axisSelector.Parent = grpAxis

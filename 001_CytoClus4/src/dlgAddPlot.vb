@@ -8,7 +8,7 @@ Public Class dlgAddPlot
     ''' </summary>
     Sub New()
         InitializeComponent()
-        Me.Icon = addPlotIcon()
+        Me.Icon = Utils.UImage.IconFromBitmap(My.Resources.icon_addplot)
     End Sub
 
     Dim WithEvents _axisSelectorX As ctrlAxisSelector
@@ -20,21 +20,9 @@ Public Class dlgAddPlot
     Dim _wsc As WorkspaceController
     Private _renewing As Boolean = False
 
-    <System.Runtime.InteropServices.DllImport("user32.dll")>
-    Private Shared Function DestroyIcon(hIcon As IntPtr) As Boolean
-    End Function
-
-    Private Shared Function addPlotIcon() As System.Drawing.Icon
-        Dim hIcon As IntPtr = My.Resources.icon_addplot.GetHicon()
-        Using tmpIcon As System.Drawing.Icon = System.Drawing.Icon.FromHandle(hIcon)
-            addPlotIcon = CType(tmpIcon.Clone(), System.Drawing.Icon)
-        End Using
-        If Environment.OSVersion.Platform = PlatformID.Win32NT Then DestroyIcon(hIcon)
-    End Function
-
     Public Sub New(ByRef w As WorkspaceController)
         InitializeComponent()
-        Me.Icon = addPlotIcon()
+        Me.Icon = Utils.UImage.IconFromBitmap(My.Resources.icon_addplot)
         _wsc = w
         Dim wf As WorkFile = _wsc.getActiveWorkFile()
 

@@ -265,4 +265,19 @@ Public Class UImage
         End If
         Throw New Exception(String.Format("Unsupported filetype: '{0}'", fileType))
     End Function
+
+    Private Declare Auto Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
+
+    ''' <summary>
+    ''' An icon of the bitmap that owns its own handle. The handle GetHicon makes is destroyed on
+    ''' Windows; elsewhere it is no Windows icon handle.
+    ''' </summary>
+    Public Shared Function IconFromBitmap(ByVal bmp As Bitmap) As Icon
+        Dim hIcon As IntPtr = bmp.GetHicon()
+        Try
+            Return CType(Icon.FromHandle(hIcon).Clone(), Icon)
+        Finally
+            If Environment.OSVersion.Platform = PlatformID.Win32NT Then DestroyIcon(hIcon)
+        End Try
+    End Function
 End Class

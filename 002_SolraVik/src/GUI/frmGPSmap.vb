@@ -21,17 +21,6 @@ Public Class frmGPSmap
     Private _zoomlevel As Integer = 13
     Private _startTime As DateTime
 
-    Private Declare Auto Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
-
-    Private Shared Function iconFromBitmap(ByVal bmp As System.Drawing.Bitmap) As System.Drawing.Icon
-        Dim hIcon As IntPtr = bmp.GetHicon()
-        Try
-            Return CType(System.Drawing.Icon.FromHandle(hIcon).Clone(), System.Drawing.Icon)
-        Finally
-            If Environment.OSVersion.Platform = PlatformID.Win32NT Then DestroyIcon(hIcon)
-        End Try
-    End Function
-
     ''' <summary>
     ''' Create a map with the coordinates of a measurement shown
     ''' </summary>
@@ -39,7 +28,7 @@ Public Class frmGPSmap
     ''' <remarks></remarks>
     Public Sub New(ByVal latLonList As List(Of PointF))
         InitializeComponent()
-        Icon = iconFromBitmap(My.Resources.geolocation)
+        Icon = Utils.UImage.IconFromBitmap(My.Resources.geolocation)
         ' This constructor builds only the map, so the label keeps its designer text.
         Me._pointList = latLonList
         buildMap()
@@ -101,7 +90,7 @@ Public Class frmGPSmap
     ''' <remarks></remarks>
     Public Sub New(ByRef datafile As SolraVik.Data.DataFileWrapper)
         InitializeComponent()
-        Icon = iconFromBitmap(My.Resources.geolocation)
+        Icon = Utils.UImage.IconFromBitmap(My.Resources.geolocation)
         init(datafile)
     End Sub
 
