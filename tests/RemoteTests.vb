@@ -112,6 +112,14 @@ Public Class RemoteTests
     End Sub
 
     <Fact>
+    Public Sub AnUnreadableDataFileStaysOnTheServerOutOfTheList()
+        Dim local = MakeFile("partly.cyz", 4000)
+        Run(Sub() _f.Client.UploadFile(local))
+        Assert.True(IO.File.Exists(ServerPath("partly.cyz")))
+        Assert.DoesNotContain("partly.cyz", LastListNames())
+    End Sub
+
+    <Fact>
     Public Sub UploadMultiPartFileAndDownloadIt()
         Dim local = MakeFile("big.bin", 2500000)
         Run(Sub() _f.Client.UploadFile(local))

@@ -89,11 +89,9 @@ Namespace Data.DataBase
 
                 If Path.GetExtension(s).ToLower() = ".cyz" Then
                     Try
-                        ' Building a CYZFile reads the file. A failure other than serialization
-                        ' leaves it out of the list, so the next load tries it again.
+                        ' Building a CYZFile reads the file. A file that can't be read, such as one
+                        ' partly written, is left out of the list, so the next load tries it again.
                         _fileList.Add(New CYZFile(s, Me._dir, fiList(fl).LastWriteTime, CInt(fiList(fl).Length)))
-                    Catch ex2 As System.Runtime.Serialization.SerializationException
-                        My.Computer.FileSystem.DeleteFile(fiList(fl).FullName)
                     Catch ex As Exception
                     End Try
                 Else
