@@ -73,6 +73,17 @@ Public Class Plot3dTests
     End Sub
 
     <Fact>
+    Public Sub RealtimeBatchesAreScaledLikeTheFirstBatchOfTheBuffer()
+        Using plot As New ScatterPlot3D()
+            plot.init(False, 10, False)
+            plot.addRealtimeDots({New Point3D With {.x = 0, .y = 0, .z = 0}, New Point3D With {.x = 1, .y = 1, .z = 1}})
+            Dim later = {New Point3D With {.x = 0, .y = 0, .z = 0}, New Point3D With {.x = 2, .y = 2, .z = 2}}
+            plot.addRealtimeDots(later)
+            Assert.Equal({2.0F, 2.0F, 2.0F}, {later(1).x, later(1).y, later(1).z})
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ChoosingAnAxisFromTheMenuRaisesUpdateDefinition()
         Using plot As New CytoScatterPlot3D()
             plot.Init(_cs, False)

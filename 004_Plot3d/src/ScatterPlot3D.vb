@@ -271,13 +271,14 @@ Partial Public Class ScatterPlot3D
     End Sub
 
     Public Sub addRealtimeDots(p() As Point3D)
-        ' Scaling is recomputed from this batch alone, so each batch is mapped into 0..1 by its
-        ' own min and max. The caller's array is changed in place.
-        Normalize(p)
-        ' The ring buffer is reallocated to exactly maxnumber entries when it is absent or was
-        ' replaced by setDots or createRandomDots. partPointer keeps its value.
         ' The lock is the same one CreateDots holds while it reads.
         SyncLock _dotsLock
+            ' The first batch of a new buffer sets the scaling and later batches are mapped by the
+            ' same scaling, so all points in the buffer share one frame. The caller's array is
+            ' changed in place.
+            Normalize(p, _dots IsNot Nothing AndAlso _dots.Length = maxnumber)
+            ' The ring buffer is reallocated to exactly maxnumber entries when it is absent or was
+            ' replaced by setDots or createRandomDots. partPointer keeps its value.
             If _dots Is Nothing OrElse _dots.Length <> maxnumber Then
                 ReDim _dots(maxnumber - 1)
             End If
@@ -345,9 +346,9 @@ Partial Public Class ScatterPlot3D
     ''' Per axis, start is the minimum and scale is max - min. For x values 2..6 that gives start 2
     ''' and scale 4, so x = 5 maps to 0.75. NaN and infinite coordinates are overwritten with 0 in
     ''' the caller's array before they are counted. An axis whose values are all equal gets a scale
-    ''' of 1.
+    ''' of 1. With keepScaling the values are only cleaned and the scaling stays.
     ''' </summary>
-    Private Sub CalculateScaling(dots() As Point3D)
+    Private Sub CalculateScaling(dots() As Point3D, Optional keepScaling As Boolean = False)
         If dots IsNot Nothing Then
             Dim maxX As Double = Double.MinValue
             Dim maxY As Double = Double.MinValue
@@ -369,6 +370,7 @@ Partial Public Class ScatterPlot3D
                 If (dots(i).z > maxZ) Then maxZ = dots(i).z
                 If (dots(i).z < minZ) Then minZ = dots(i).z
             Next
+            If keepScaling Then Return
 
             _xStart = minX
             _xScale = maxX - minX
@@ -398,9 +400,9 @@ Partial Public Class ScatterPlot3D
         p.y = (p.y - _yStart) / _yScale
         p.z = (p.z - _zStart) / _zScale
     End Sub
-    Private Sub Normalize(dots() As Point3D)
+    Private Sub Normalize(dots() As Point3D, Optional keepScaling As Boolean = False)
         If dots IsNot Nothing Then
-            CalculateScaling(dots)
+            CalculateScaling(dots, keepScaling)
 
             For i = 0 To dots.Length - 1
                 Normalize(dots(i))
