@@ -327,10 +327,11 @@ Public Class ExportTests
         For i = 0 To words.Length - 2 Step 2
             kw(words(i)) = words(i + 1)
         Next
-        Assert.Equal(off(1) + 1, off(2))
-        Assert.Equal(off(2), Integer.Parse(kw("$BEGINDATA")))
-        Assert.Equal(off(3), Integer.Parse(kw("$ENDDATA")))
-        Assert.Equal(fcs.Length - 1, off(3))
+        Dim dataOff = {Integer.Parse(kw("$BEGINDATA")), Integer.Parse(kw("$ENDDATA"))}
+        Assert.Equal(off(1) + 1, dataOff(0))
+        Assert.Equal(fcs.Length - 1, dataOff(1))
+        ' Data offsets past 99,999,999 are 0 in the header (FCS 3.1)
+        Assert.Equal(If(dataOff(1) <= 99999999, dataOff, {0, 0}), {off(2), off(3)})
         Return kw
     End Function
 
@@ -350,6 +351,26 @@ Public Class ExportTests
             Assert.Equal(dfw.MeasurementSettings.UserRemarks, ReadFcs(fcsFile, fcs, off)("$COM"))
             Assert.Equal(1.5F, BitConverter.ToSingle(fcs, off(2)))
         Next
+    End Sub
+
+    <Fact>
+    Public Sub FcsDataEndingPastTheHeaderFieldsIsGivenInText()
+        Dim dfw As New DataFileWrapper(MakeFile("fcs"), False)
+        Dim fcsFile = Path.Combine(_out, "big.fcs")
+        Dim w As New FCS_Writer("fcs.cyz", fcsFile, dfw)
+        For c = 1 To 100 : w.AddColumn("c" & c) : Next
+        w.WriteHeaders()
+        Dim row(99) As Single
+        For p = 0 To 250000 ' 100 singles an event: the data ends past 99,999,999
+            row(99) = p
+            w.AddValues(row)
+            w.WriteValues()
+        Next
+        w.Close()
+        Dim fcs As Byte() = Nothing, off As Integer() = Nothing
+        Dim kw = ReadFcs(fcsFile, fcs, off)
+        Assert.Equal(250000.0F, BitConverter.ToSingle(fcs, Integer.Parse(kw("$ENDDATA")) - 3))
+        File.Delete(fcsFile)
     End Sub
 
     Private Class MatArray

@@ -186,10 +186,12 @@ Public Class FCS_Writer
           String.Format(ci, "$BEGINDATA\{0}\$ENDDATA\{1}\", dataBeginStr, dataEndStr)
           )
       ' "FCS3.1" padded to 10 characters plus six right-aligned 8-character fields gives 58 bytes,
-      ' which is why TEXT starts at 58; the zero analysis offsets mean none.
+      ' which is why TEXT starts at 58; the zero analysis offsets mean none. Data offsets too wide
+      ' for their fields are given as 0 there, and only $BEGINDATA/$ENDDATA hold them (FCS 3.1).
+      Dim dataInHeader As Boolean = dataEnd <= 99999999
       Dim fcsHeader() As Byte = System.Text.Encoding.UTF8.GetBytes(
           String.Format(ci, "FCS3.1    {0,8:D}{1,8:D}{2,8:D}{3,8:D}{4,8:D}{5,8:D}",
-                        58, 58 + hdrB.Length + dataB.Length - 1, dataBegin, dataEnd,
+                        58, 58 + hdrB.Length + dataB.Length - 1, If(dataInHeader, dataBegin, 0), If(dataInHeader, dataEnd, 0),
                         0, 0)
           )
       ' File.Create overwrites any existing file.
