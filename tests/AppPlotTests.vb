@@ -50,6 +50,27 @@ Public Class AppPlotTests
     End Sub
 
     <Fact>
+    Public Sub OftenUsedPlotsWithEqualCountsAreAllListed()
+        Dim cs = Machines.getCytoSettings(Machines.Galdera_SerNr)
+        Dim shown = cs.ChannelList.Where(Function(c) c.ChannelInfo IsNot Nothing AndAlso c.ChannelInfo.visible).ToList()
+        Dim oldDir = SolraVik.Dirs.stdSettingsDirPath
+        SolraVik.Dirs.stdSettingsDirPath = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())
+        IO.Directory.CreateDirectory(SolraVik.Dirs.stdSettingsDirPath)
+        Try
+            Dim popular As New ctrlPlotListBox.PopularPlots()
+            Dim used = Enumerable.Range(0, 5).Select(Function(i) New DotPlotDefinition(New SingleAxis(shown(0), ChannelData.ParameterSelector.PeakValue, cs), New SingleAxis(shown(1), CType(i, ChannelData.ParameterSelector), cs))).ToList()
+            For Each d In used
+                popular.countThisPlot(d)
+            Next
+            ' each used once: the last three as recent plots, then all five by count
+            Assert.Equal(used.Select(Function(d) d.Name).OrderBy(Function(n) n), popular.Definitions.Select(Function(d) d.Name).OrderBy(Function(n) n))
+        Finally
+            IO.Directory.Delete(SolraVik.Dirs.stdSettingsDirPath, True)
+            SolraVik.Dirs.stdSettingsDirPath = oldDir
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub PulsePlotSettingsScaleInInchesAndTurnTheLengthsLabelOff()
         Dim props As New PulseGraphProps()
         Dim pane As New ZedGraph.GraphPane()

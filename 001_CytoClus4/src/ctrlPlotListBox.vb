@@ -250,21 +250,14 @@ Public Class ctrlPlotListBox
                 'First, add recently used plots.
                 retList.AddRange(_recentlyUsed)
 
-                'Copy frequencies list
-                Dim copyfreq(_frequencies.Count - 1) As Integer
-                ' Sorting a copy leaves _frequencies aligned with _plots. For example, counts
-                ' {2,5,1} give a sorted copy of {5,2,1}.
-                _frequencies.CopyTo(copyfreq)
-
-                'Order copy list, highest frequency first
-                Array.Sort(copyfreq)
-                Array.Reverse(copyfreq)
+                'Order the plot indices, highest frequency first
+                ' Sorting indices leaves _frequencies aligned with _plots. For example, counts
+                ' {2,5,1} give the order {1,0,2}; equal counts keep their list order.
+                Dim order = Enumerable.Range(0, _frequencies.Count).OrderByDescending(Function(i) _frequencies(i))
 
                 'Pick 8 most popular
-                For Each freq As Integer In copyfreq
-                    ' The plot is found by its count value. With counts {2,5,1}, the value 5 finds
-                    ' index 1.
-                    retList.Add(_plots(_frequencies.FindIndex(Function(inlist As Integer) inlist = freq)))
+                For Each plotIndex As Integer In order
+                    retList.Add(_plots(plotIndex))
                     ' Recent plots count toward the limit of 8. With three recent plots, at most
                     ' five popular plots are added before the loop exits.
                     If retList.Count >= 8 Then Exit For
