@@ -139,6 +139,16 @@ Public Class GuiTests
             Assert.Same(_cs.ChannelList(1), sel.Axis.Channel)
             Assert.Equal(ChannelData.ParameterSelector.Length, sel.Axis.Parameter)
         End Using
+        ' the designer's placeholder items stand for no channel
+        Using frm As New Form, sel As New ctrlChannelParameterSelector()
+            frm.Controls.Add(sel)
+            frm.Show()
+            Dim channel As ChannelWrapper = Nothing
+            AddHandler sel.NewChannel, Sub(ByRef c) channel = c
+            AllControls(sel).OfType(Of ctrlChannelComboBox)().Single().SelectedIndex = 0
+            Application.DoEvents()
+            Assert.Null(channel)
+        End Using
     End Sub
 
     <Fact>

@@ -154,9 +154,10 @@ Public Class ctrlChannelComboBox
 #Region "Properties"
 
     Protected Overrides Sub OnSelectedValueChanged(ByVal e As System.EventArgs)
-        ' The base runs first, so SelectedValueChanged handlers run before ChannelSelected.
+        ' The base runs first, so SelectedValueChanged handlers run before ChannelSelected. The
+        ' placeholder items have no channel to report.
         MyBase.OnSelectedValueChanged(e)
-        If Me.CanRaiseEvents And Not Me.DisableEvents Then
+        If Me.CanRaiseEvents And Not Me.DisableEvents AndAlso Me.SelectedIndex < _channels.Count Then
             RaiseEvent ChannelSelected(_channels(Me.SelectedIndex))
         End If
     End Sub
