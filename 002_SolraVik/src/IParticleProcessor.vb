@@ -150,8 +150,9 @@ Public Class IIFProcessor
 
                 ' 2. Orig export but now with scalebar
                 If exportUncroppedWithScalebar Then
-                    Dim uncropped_ScaleImage As Drawing.Image = Data.ParticleHandling.CytoImage.AddScalebar(origImage, scale)
-                    SaveImage(uncropped_ScaleImage, particle.ID, "Uncropped_With_Scalebar")
+                    Using uncropped_ScaleImage As Drawing.Image = Data.ParticleHandling.CytoImage.AddScalebar(origImage, scale)
+                        SaveImage(uncropped_ScaleImage, particle.ID, "Uncropped_With_Scalebar")
+                    End Using
                 End If
 
                 ' 3. If crop => (include or with scalebar)
@@ -171,8 +172,9 @@ Public Class IIFProcessor
 
                         ' If need to save the cropped image with scale => add scalebar and export
                         If exportCroppedWithScalebar Then
-                            Dim croppedWithScale_Image As Drawing.Image = Data.ParticleHandling.CytoImage.AddScalebar(processedImage, scale)
-                            SaveImage(croppedWithScale_Image, particle.ID, "Cropped_With_Scalebar")
+                            Using croppedWithScale_Image As Drawing.Image = Data.ParticleHandling.CytoImage.AddScalebar(processedImage, scale)
+                                SaveImage(croppedWithScale_Image, particle.ID, "Cropped_With_Scalebar")
+                            End Using
                         End If
 
                     End If
