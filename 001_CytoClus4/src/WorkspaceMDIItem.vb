@@ -36,15 +36,14 @@ Public MustInherit Class WorkspaceMDIItem
         _workspaceFile = Nothing
     End Sub
     ''' <summary>
-    ''' Handlers are detached before handleClose runs, so they stay detached even if the close is
-    ''' cancelled. handleClose can set e.Cancel to keep the item. A Nothing e counts as not
-    ''' cancelled.
+    ''' Handlers are detached only when the close goes ahead, so an item that stays open keeps
+    ''' them. handleClose can set e.Cancel to keep the item. A Nothing e counts as not cancelled.
     ''' </summary>
     Public Sub Close(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
-        RemoveHandler _WPFControl.Loaded, AddressOf OnLoaded
-        RemoveHandler _WPFControl.SizeChanged, AddressOf OnSizeChanged
         handleClose(sender, e)
         If e Is Nothing OrElse Not e.Cancel Then
+            RemoveHandler _WPFControl.Loaded, AddressOf OnLoaded
+            RemoveHandler _WPFControl.SizeChanged, AddressOf OnSizeChanged
             _workspaceFile.RemoveMDIItems(Me)
         Else
             cancelHide = True
