@@ -67,11 +67,13 @@ Public Class ctrlNotepad
 
     Public Sub saveText()
         _datafile.MeasurementSettings.UserRemarks = remarksText()
+        saveDatafileRequest()
+        ' A failed save keeps its changes listed, and the text stays unsaved.
+        If _datafileChanges.isChanged Then Return
         _textChanged = False
         cmdSave.Enabled = False
         ' This stays True until the next Initialize, even after later edits are saved.
         _datafileModified = True
-        saveDatafileRequest()
     End Sub
 
     Public ReadOnly Property unsavedText As Boolean
