@@ -949,6 +949,11 @@ Partial Public Class MainWindow
 
     Private Sub exportFilesFromDatabase() Handles _databaseView.exportFilesClicked
         If My.Settings.ExportSettings Is Nothing Then My.Settings.ExportSettings = New MeasurementSettings.ExportSettings()
+        If _wsc Is Nothing Then
+            ' The export dialog offers the channels and sets of the open data file.
+            MsgBox("Please open a data file of the instrument first.", MsgBoxStyle.Exclamation, "No data file open")
+            Return
+        End If
 
         If _wsc IsNot Nothing Then
             Dim s = _wsc.SelectedSet
