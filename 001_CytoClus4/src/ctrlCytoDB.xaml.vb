@@ -761,7 +761,8 @@ Public Class ctrlCytoDB
                 End If
                 ' min and max are converted to Date or Double by implicit conversion. If either
                 ' fails, query still holds the untyped original, so the text is matched as plain
-                ' column text instead. A bound left empty keeps the type's default value.
+                ' column text instead, as it is for a text column. A bound left empty keeps the type's
+                ' default value.
                 Try
                     If _cytoDatatable.Columns(query.column).DataType Is GetType(Date) Then
                         Dim tempQuery As New searchQuery(Of Date)
@@ -770,7 +771,7 @@ Public Class ctrlCytoDB
                         If max <> "" Then tempQuery.range_max = max
                         tempQuery.column = query.column
                         query = tempQuery
-                    Else
+                    ElseIf _cytoDatatable.Columns(query.column).DataType IsNot GetType(String) Then
                         Dim tempQuery As New searchQuery(Of Double)
                         tempQuery.mode = mode
                         If min <> "" Then tempQuery.range_min = min
