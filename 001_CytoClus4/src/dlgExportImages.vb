@@ -29,6 +29,14 @@ Public Class dlgExportImages
     Declare Function GetEnhMetaFileBits Lib "gdi32" (ByVal hemf As Integer, ByVal cbBuffer As Integer, ByVal lpbBuffer As Byte()) As Integer
 
     ''' <summary>
+    ''' Converts an enhanced metafile to Windows metafile bits; with a Nothing buffer it returns the
+    ''' size needed.
+    ''' </summary>
+    Declare Function GdipEmfToWmfBits Lib "gdiplus" (ByVal hEmf As IntPtr, ByVal cbData16 As Integer, ByVal pData16 As Byte(), ByVal iMapMode As Integer, ByVal eFlags As Integer) As Integer
+    Const MM_ANISOTROPIC As Integer = 8
+    Const EmfToWmfBitsFlagsIncludePlaceable As Integer = 2
+
+    ''' <summary>
     ''' Inches per centimetre, about 0.3937. Pixels = cm * DPI * cm2inch, so 15 cm at 300 DPI gives
     ''' about 1772 px.
     ''' </summary>
@@ -242,7 +250,7 @@ Public Class dlgExportImages
                     If SaveAsDialog.FilterIndex = 1 Then
                         im.Save(SaveAsDialog.FileName, encode, eps)
                     Else
-                        im.Save(SaveAsDialog.FileName, x)
+                        saveImage(im, SaveAsDialog.FileName, x)
                     End If
                 End If
             Catch exi As InvalidOperationException
@@ -327,7 +335,7 @@ Public Class dlgExportImages
                         imgs(i).Save(prefix & "_" & sfn(i) & ext, encode, eps)
                     Else
                         'Save image without extra parameters
-                        imgs(i).Save(prefix & "_" & sfn(i) & ext, x)
+                        saveImage(imgs(i), prefix & "_" & sfn(i) & ext, x)
                     End If
                 Next
             End If
@@ -343,6 +351,38 @@ Public Class dlgExportImages
         Next
         Return Nothing
     End Function
+
+    ''' <summary>
+    ''' GDI+ has no metafile encoders: Image.Save writes PNG data for Emf and Wmf. A metafile is
+    ''' therefore recorded by drawing the image into one, and a Windows metafile is converted from
+    ''' that recording with its placeable header.
+    ''' </summary>
+    Private Sub saveImage(im As Drawing.Image, fileName As String, format As ImageFormat)
+        If Not format.Equals(ImageFormat.Emf) AndAlso Not format.Equals(ImageFormat.Wmf) Then
+            im.Save(fileName, format)
+            Return
+        End If
+        Using reference = Me.CreateGraphics(), recording As New MemoryStream()
+            Dim hdc = reference.GetHdc()
+            Using mf As New Metafile(recording, hdc, New Rectangle(0, 0, im.Width, im.Height), MetafileFrameUnit.Pixel, EmfType.EmfOnly)
+                reference.ReleaseHdc(hdc)
+                Using g = Graphics.FromImage(mf)
+                    g.DrawImage(im, 0, 0, im.Width, im.Height)
+                End Using
+                Using fs As New FileStream(fileName, FileMode.Create)
+                    If format.Equals(ImageFormat.Emf) Then
+                        saveMetafile(fs, mf)
+                    Else
+                        Dim hEmf = mf.GetHenhmetafile()
+                        Dim size = GdipEmfToWmfBits(hEmf, 0, Nothing, MM_ANISOTROPIC, EmfToWmfBitsFlagsIncludePlaceable)
+                        Dim bits(size - 1) As Byte
+                        GdipEmfToWmfBits(hEmf, size, bits, MM_ANISOTROPIC, EmfToWmfBitsFlagsIncludePlaceable)
+                        fs.Write(bits, 0, size)
+                    End If
+                End Using
+            End Using
+        End Using
+    End Sub
 
     Private Shared Sub saveMetafile(ByVal stream As Stream, ByVal metafile As Metafile)
         ' Truncated to Int32 to match the Integer parameter of the GetEnhMetaFileBits declaration.
