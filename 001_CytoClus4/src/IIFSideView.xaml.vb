@@ -545,6 +545,7 @@ Public Class IIFSideView
                                 Dim img As Image = imgPart.Image
                                 img = CytoImage.AddTextInfo(img, .chkShowScaleBar.Checked, imageScaleMuPerPixel, .chkShowParticleId.Checked, CType(imgPart, SolraVik.Data.ParticleHandling.Particle).ID)
                                 SaveToDisk(img, filename2, format, CType(imgPart, SolraVik.Data.ParticleHandling.Particle).ID, "Raw")
+                                img.Dispose()
                             End If
 
                             If .chkSaveCropped.Checked Then
@@ -553,6 +554,7 @@ Public Class IIFSideView
                                     Dim img As Image = imgPart.ProcessedImage
                                     img = CytoImage.AddTextInfo(img, .chkShowScaleBar.Checked, imageScaleMuPerPixel, .chkShowParticleId.Checked, CType(imgPart, SolraVik.Data.ParticleHandling.Particle).ID)
                                     SaveToDisk(img, filename2, format, CType(imgPart, SolraVik.Data.ParticleHandling.Particle).ID, "Cropped")
+                                    img.Dispose()
                                 Else
                                     MessageBox.Show("The image cannot be cropped because there is no recorded background image in the datafile", "Cropping Not Possible", MessageBoxButton.OK, MessageBoxImage.Error)
                                 End If
@@ -655,6 +657,7 @@ Public Class IIFSideView
                                 imgPart = CytoImage.AddScalebar(imgPart, imageScaleMuPerPixel)
                             End If
                             SaveToDisk(imgPart, filename2, fileType, CType(part, SolraVik.Data.ParticleHandling.Particle).ID, "Raw")
+                            If showScalebar Then imgPart.Dispose()
                         End If
 
                         If cropped Then
