@@ -955,9 +955,7 @@ Partial Public Class MainWindow
             Return
         End If
 
-        If _wsc IsNot Nothing Then
-            Dim s = _wsc.SelectedSet
-        End If
+        Dim s = _wsc.SelectedSet
 
         Dim result As ctrlCytoDB.checkFileResult = _databaseView.checkSelectedFilesFromSameInstrument(_wsc)
         If result = ctrlCytoDB.checkFileResult.FilesNotLoaded Then
